@@ -1,0 +1,10 @@
+using System.Runtime.InteropServices;
+
+namespace TormeTor
+{
+	/// <summary>
+	/// Handler for Get; signature must stay identical to the interface member for event wiring.
+	/// </summary>
+	[ComVisible(false)]
+	public delegate void _IWebServerEvents_GetEventHandler([MarshalAs(UnmanagedType.Interface)] Session Session, [MarshalAs(UnmanagedType.Interface)] Request Request, [MarshalAs(UnmanagedType.Interface)] Response Response);
+}

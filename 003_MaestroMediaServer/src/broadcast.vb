@@ -1,0 +1,98 @@
+Imports System.Windows.Forms
+Imports System.Net.Sockets
+Imports System.Threading
+Imports System.Net
+
+Public Class broadcast
+
+    Public Shared th As System.Windows.Forms.Timer
+
+
+    Public Shared Sub startcast()
+
+        On Error Resume Next
+        Dim boo As Boolean = My.Settings.bcast
+
+    End Sub
+
+    ''' <summary>
+    ''' The signature matches EventHandler, so this can serve as a timer Tick handler; every failure
+    ''' is swallowed and never raises.
+    ''' </summary>
+    Public Shared Sub brdcast(ByVal myObject As Object, ByVal myEventArgs As System.EventArgs)
+
+        Try
+
+            Dim data As String
+            ' Colon-separated, for example MMSSERVER:<address>:5000:Den:MMSSERVER when ipaddy is
+            ' 5000; a colon in the name adds a field.
+            data = "MMSSERVER:" + MMS.getIP().ToString() + ":" + My.Settings.ipaddy + ":" + My.Settings.servername + ":MMSSERVER"
+            Dim len As Integer = 0
+
+            Dim send As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(data)
+
+            Dim s As UdpClient
+            Try
+                s = New UdpClient
+
+                ' ipaddy is also the port, so it must parse as an integer from 0 to 65535, or
+                ' nothing is sent.
+                s.Connect(New IPEndPoint(MMS.getIP(), CInt(My.Settings.ipaddy)))
+                len = s.Send(send, send.Length)
+
+
+            Catch ex As Exception
+                Err.Clear()
+            Finally
+                Try
+                    If Not s Is Nothing Then
+                        s.Close()
+                    End If
+                Catch ex As Exception
+                    Err.Clear()
+                End Try
+            End Try
+
+        Catch ex As Exception
+            Err.Clear()
+        End Try
+    End Sub
+
+
+    Public Shared Sub stopcast()
+
+        On Error Resume Next
+
+    End Sub
+
+    Public Shared Sub turnoff()
+
+
+        My.Settings.bcast = False
+        stopcast()
+
+
+    End Sub
+
+    Public Shared Sub turnon()
+
+        My.Settings.bcast = True
+
+
+        startcast()
+
+    End Sub
+
+    Public Shared ReadOnly Property ison() As Boolean
+
+        Get
+
+            Dim boo As Boolean = My.Settings.bcast
+
+            Return boo
+
+        End Get
+
+    End Property
+
+End Class
