@@ -14,7 +14,7 @@ namespace AxTormeTor
     [DefaultEvent("Error")]
     [AxHost.ClsidAttribute("{e0e04098-a0f5-11d3-9114-00105a17b608}")]
     [DesignTimeVisible(true)]
-    public class AxWebServer : AxHost
+    public partial class AxWebServer : AxHost
 	{
 
 		/// <summary>
@@ -468,7 +468,7 @@ namespace AxTormeTor
 		/// <summary>
 		/// Passes every argument straight to the control. No range or null checks are done here.
 		/// </summary>
-		public virtual void Start(int localPort, int localSecurePort, string localAddress, string localSecureAddress, int backlog, int secureBacklog)
+		public virtual void Start(int localPort, int localSecurePort, string localAddress, string localSecureAddress, int backlog = 0, int secureBacklog = 0)
 		{
 			if (ocx == null)
 			{

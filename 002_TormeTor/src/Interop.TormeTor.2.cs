@@ -125,10 +125,10 @@ namespace TormeTor
     }
 
     /// <summary>
-    /// CoClass lets C# code write new DartStream(), which creates DartStreamClass. This interface
-    /// shares the IID of IDartStream, so both names refer to one COM interface.
+    /// CoClass lets C# code write new DartStream(), which creates ManagedDartStream, the managed
+    /// stream of the component's replacement. This interface shares the IID of IDartStream.
     /// </summary>
-    [global::System.Runtime.InteropServices.CoClassAttribute(typeof(DartStreamClass))]
+    [global::System.Runtime.InteropServices.CoClassAttribute(typeof(ManagedDartStream))]
     [global::System.Runtime.InteropServices.GuidAttribute("0C1F87AD-AE62-11D3-911C-00105A17B608")]
     [global::System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(4160)))]
     [global::System.Runtime.InteropServices.ComImportAttribute()]
@@ -366,7 +366,7 @@ namespace TormeTor
     [global::System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(4160)))]
     [global::System.Runtime.InteropServices.GuidAttribute("E0E04094-A0F5-11D3-9114-00105A17B608")]
     [global::System.Runtime.InteropServices.ComImportAttribute()]
-    public interface IResponse
+    public partial interface IResponse
     {
         /// <summary>
         /// DispId 9 must match ResponseClass.Send.
@@ -441,7 +441,7 @@ namespace TormeTor
     [global::System.Runtime.InteropServices.ClassInterfaceAttribute(global::System.Runtime.InteropServices.ClassInterfaceType.None)]
     [global::System.Runtime.InteropServices.GuidAttribute("E0E04095-A0F5-11D3-9114-00105A17B608")]
     [global::System.Runtime.InteropServices.ComImportAttribute()]
-    public class ResponseClass : IResponse, Response
+    public partial class ResponseClass : IResponse, Response
     {
 
         /// <summary>
@@ -499,7 +499,7 @@ namespace TormeTor
     [global::System.Runtime.InteropServices.GuidAttribute("E0E04098-A0F5-11D3-9114-00105A17B608")]
     [global::System.Runtime.InteropServices.ComSourceInterfacesAttribute("TormeTor._IWebServerEvents\0\0")]
     [global::System.Runtime.InteropServices.ComImportAttribute()]
-    public class WebServerClass : IWebServer, WebServer, _IWebServerEvents_Event
+    public partial class WebServerClass : IWebServer, WebServer, _IWebServerEvents_Event
     {
         /// <summary>
         /// LocalPort and LocalSecurePort default to 80 and 443 via DefaultParameterValue when
@@ -612,6 +612,8 @@ namespace TormeTor
         secureTLS = 4,
 
         secureNone = 5,
+
+        HttpAndHttps = 6,
     }
 
     /// <summary>
@@ -673,7 +675,7 @@ namespace TormeTor
     [global::System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(4160)))]
     [global::System.Runtime.InteropServices.GuidAttribute("E0E04097-A0F5-11D3-9114-00105A17B608")]
     [global::System.Runtime.InteropServices.ComImportAttribute()]
-    public interface IWebServer
+    public partial interface IWebServer
     {
 
         /// <summary>

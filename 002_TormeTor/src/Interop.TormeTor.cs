@@ -175,7 +175,7 @@ namespace TormeTor
     /// acts as the default indexer.
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate), DefaultMember("Item"), ClassInterface(ClassInterfaceType.None), Guid("01512C54-A0E9-11D3-9114-00105A17B608")]
-    public class CookiesClass : ICookies, Cookies, System.Collections.IEnumerable
+    public partial class CookiesClass : ICookies, Cookies, System.Collections.IEnumerable
     {
         // Methods
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), TypeLibFunc(TypeLibFuncFlags.FRestricted), DispId(-4)]

@@ -10,7 +10,7 @@ namespace TormeTor
     /// and Advise cookie. The connection point is found on the first add and released when the last
     /// helper of any kind is removed.
     /// </summary>
-    internal sealed class _IWebServerEvents_EventProvider : _IWebServerEvents_Event, IDisposable
+    internal sealed partial class _IWebServerEvents_EventProvider : _IWebServerEvents_Event, IDisposable
     {
         /// <summary>
         /// Set once by the constructor and kept for the provider's lifetime, so Init can run again

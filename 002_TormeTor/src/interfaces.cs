@@ -73,7 +73,7 @@ namespace TormeTor
 	[Guid("01512C53-A0E9-11D3-9114-00105A17B608")]
 	[TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FDual)]
 	[DefaultMember("Item")]
-	public interface ICookies : IEnumerable
+	public partial interface ICookies : IEnumerable
 	{
 		// Methods
 		[MethodImpl(MethodImplOptions.InternalCall)]

@@ -11,7 +11,8 @@ Public Class maestro_webserver
             Dim aBindingFlags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic
             Dim aFieldInfo As System.Reflection.FieldInfo = GetType(AxHost).GetField("licenseKey", aBindingFlags)
 
-            aFieldInfo.SetValue(serv, privateKeyFalse)
+            ' The component's own key; a host whose AxHost has no such field needs none.
+            If Not aFieldInfo Is Nothing Then aFieldInfo.SetValue(serv, privateKeyFalse)
 
             serv.CreateControl()
             serv.Hide()
@@ -125,7 +126,7 @@ Public Class maestro_webserver
             If r.FileName = "/" Then
                 Dim madeIT As Boolean = selectionMade(e)
                 If madeIT = False Then
-                    Dim uagent As String = r.Header.Find(TormeTor.HttpLabelConstants.HttpLabelUser_Agent)
+                    Dim uagent As String = r.Header.Find(TormeTor.HttpLabelConstants.httpUserAgent)
                     If uagent.Contains("PSP") Then
                         Dim okygo As Boolean = setSelections("mini", "6", e)
                         Dim f As String = "/"
@@ -477,7 +478,7 @@ jump:
                 fd = System.IO.File.ReadAllText(fle)
                 stream.Write(fd)
                 rs.Status = 200
-                rs.Header.Add(TormeTor.HttpLabelConstants.HttpLabelContent_Type, "text/*")
+                rs.Header.Add(TormeTor.HttpLabelConstants.httpContentType, "text/*")
                 rs.Body = stream
                 rs.Send()
             Else

@@ -5,17 +5,7 @@ Partial Module wmp
 
     Partial Public Class playerfunctions
 
-        Public artistlist As List(Of String), _
-               artistLetterlist As List(Of String), _
-               albumLetterlist As List(Of String), _
-               albumlist As List(Of String), _
-               genrelist As List(Of String), _
-               genreartists As Hashtable, _
-               playlistart As Hashtable, _
-               loading As Boolean, _
-               trackdb As Hashtable, _
-               spot_gnr As Hashtable, _
-               spot_yr As Hashtable
+        Public artistlist As List(Of String)
 
         Public Function setTrackInfo(ByVal id As String, ByVal nm As String, ByVal vl As String) As String
 
