@@ -206,10 +206,7 @@ namespace TormeTor
 	public interface CertificateStore : ICertificateStore
 	{
 	}
-}
 
-namespace TormeTor
-{
 	/// <summary>
 	/// The events of _IWebServerEvents_Event, each handed to the provider's add_ and remove_
 	/// method of the same name.

@@ -57,9 +57,9 @@ namespace TormeTor
 		public object Body { get; set; }
 		public HttpHeaderFields Header { get { return header; } }
 		public Cookies Cookies { get { return cookies; } }
-		public bool Sent { get; private set; }
+		public bool Sent { get { return sent.WaitOne(0); } }
 
-		public void Send() { Sent = true; sent.Set(); }
+		public void Send() { sent.Set(); }
 
 		internal void WaitSent(int milliseconds) { sent.WaitOne(milliseconds); }
 	}
