@@ -24,10 +24,13 @@ namespace TormeTor
 		private readonly ManagedHeaderFields header = new ManagedHeaderFields();
 		private readonly ManagedCookies cookies = new ManagedCookies();
 
-		/// <summary>Variables come from the query string and from a urlencoded POST body.</summary>
+		/// <summary>
+		/// FileName is the path as the browser sent it, decoded (dot segments stay); variables come
+		/// from the query string and from a urlencoded POST body.
+		/// </summary>
 		public ManagedRequest(HttpListenerRequest r)
 		{
-			fileName = Uri.UnescapeDataString(r.Url.AbsolutePath);
+			fileName = Uri.UnescapeDataString(r.RawUrl.Split('?')[0]);
 			variables.Parse(r.Url.Query.TrimStart('?'));
 			if (r.HasEntityBody && (r.ContentType ?? "").StartsWith("application/x-www-form-urlencoded", StringComparison.OrdinalIgnoreCase))
 				using (StreamReader reader = new StreamReader(r.InputStream, Encoding.UTF8))
