@@ -93,10 +93,9 @@ Public Class HSPI
         Try
             REFRESH_DAYS = getModuleProperty("library_rebuild_days")
             REFRESH_TIME = getModuleProperty("library_rebuild_time")
-            ' Ticks land on the same minute past each hour as this call did. musicTimerFired acts
-            ' only when a tick's hour and minute equal the configured ones; for example, starting
-            ' at 10:15 gives ticks at 11:15, 12:15 and so on.
-            rtimer = New Threading.Timer(rcallback, New Object, 3600000, 3600000)   'Timer Set To Fire Every 60 Minutes
+            ' Ticks come once a minute, half-way through it, so musicTimerFired sees every hour
+            ' and minute and acts when they equal the configured ones.
+            rtimer = New Threading.Timer(rcallback, New Object, ((90 - DateTime.Now.Second) Mod 60) * 1000, 60000)   'Timer Set To Fire Every Minute
         Catch x As Exception
             Err.Clear()
         End Try
@@ -319,8 +318,8 @@ Public Class HSPI
                     ElseIf val2 = "songsbygenre" Then
                         retval = mlibrary.getSongsForArtistByGenre(val3, val5)
                     Else
-                        ' An unknown view type falls back to all artists, with no filter argument.
-                        retval = mlibrary.getArtists()
+                        ' An unknown view type falls back to all artists.
+                        retval = mlibrary.getArtists("all")
                     End If
                 ElseIf val1 = "getlibraryinfo" Then
                     retval = mlibrary.getLibraryInfo(val2)
@@ -402,7 +401,7 @@ Public Class HSPI
         On Error Resume Next
         Dim retval As String = ""
         MMS.showLoadingWarning()
-        mlibrary.loadLibrary(True)
+        mlibrary.loadLibrary()
         MMS.stopLoadingWarning()
         retval = "&sendstatus=success"
         Return retval
@@ -414,7 +413,7 @@ Public Class HSPI
     Public Shared Function refreshLibraryWithoutWarning() As String
         On Error Resume Next
         Dim retval As String = ""
-        mlibrary.loadLibrary(True)
+        mlibrary.loadLibrary()
         retval = "&sendstatus=success"
         Return retval
     End Function
@@ -427,7 +426,7 @@ Public Class HSPI
         On Error Resume Next
         Dim retval As String = ""
         MMS.showLoadingWarning()
-        mlibrary.addNewToLibrary(True)
+        mlibrary.addNewToLibrary()
         MMS.stopLoadingWarning()
         retval = "&sendstatus=success"
         Return retval
@@ -515,9 +514,9 @@ Public Class HSPI
 
                         mlibrary.librarytype = staticinfo.readVar("librarytype")
                         mlibrary.hasmusic = CBool(staticinfo.readVar("hasmusic"))
-                        mlibrary.hasmusicvids = CBool(staticinfo.readVar("hasmusic"))
-                        mlibrary.hasmovies = CBool(staticinfo.readVar("hasmusic"))
-                        mlibrary.hastv = CBool(staticinfo.readVar("hasmusic"))
+                        mlibrary.hasmusicvids = CBool(staticinfo.readVar("hasmusicvids"))
+                        mlibrary.hasmovies = CBool(staticinfo.readVar("hasmovies"))
+                        mlibrary.hastv = CBool(staticinfo.readVar("hastv"))
                         mlibrary.tracktypes = staticinfo.DeserializeArtHash(staticinfo.readVar("tracktypes"))
                         mlibrary.playlistart = staticinfo.DeserializeArtHash(staticinfo.readVar("playlistart"))
 
@@ -570,9 +569,9 @@ Public Class HSPI
 
                             mlibrary.librarytype = staticinfo.readVar("librarytype")
                             mlibrary.hasmusic = CBool(staticinfo.readVar("hasmusic"))
-                            mlibrary.hasmusicvids = CBool(staticinfo.readVar("hasmusic"))
-                            mlibrary.hasmovies = CBool(staticinfo.readVar("hasmusic"))
-                            mlibrary.hastv = CBool(staticinfo.readVar("hasmusic"))
+                            mlibrary.hasmusicvids = CBool(staticinfo.readVar("hasmusicvids"))
+                            mlibrary.hasmovies = CBool(staticinfo.readVar("hasmovies"))
+                            mlibrary.hastv = CBool(staticinfo.readVar("hastv"))
                             mlibrary.tracktypes = staticinfo.DeserializeArtHash(staticinfo.readVar("tracktypes"))
                             mlibrary.playlistart = staticinfo.DeserializeArtHash(staticinfo.readVar("playlistart"))
 
@@ -624,9 +623,9 @@ Public Class HSPI
 
                                 mlibrary.librarytype = staticinfo.readVar("librarytype")
                                 mlibrary.hasmusic = CBool(staticinfo.readVar("hasmusic"))
-                                mlibrary.hasmusicvids = CBool(staticinfo.readVar("hasmusic"))
-                                mlibrary.hasmovies = CBool(staticinfo.readVar("hasmusic"))
-                                mlibrary.hastv = CBool(staticinfo.readVar("hasmusic"))
+                                mlibrary.hasmusicvids = CBool(staticinfo.readVar("hasmusicvids"))
+                                mlibrary.hasmovies = CBool(staticinfo.readVar("hasmovies"))
+                                mlibrary.hastv = CBool(staticinfo.readVar("hastv"))
                                 mlibrary.tracktypes = staticinfo.DeserializeArtHash(staticinfo.readVar("tracktypes"))
                                 mlibrary.playlistart = staticinfo.DeserializeArtHash(staticinfo.readVar("playlistart"))
 
@@ -646,6 +645,8 @@ Public Class HSPI
                             End Try
                         End Try
                     End Try
+                    ' The lists the commands read are chosen from the cached ones, as after a rebuild.
+                    mlibrary.setLibraryType(mlibrary.librarytype)
                 Else
                     HSPI.hs.writelog("MAESTRO ERROR", "Music Database Read Failure, File Is Empty, Reloading Library")
                     initial_reload = True   'Needed To Check If The Library Was Rebuilt During Start
@@ -714,7 +715,7 @@ Public Class HSPI
     End Sub
 
     ''' <summary>
-    ''' Runs on a thread-pool thread at every hourly tick; a tick that is still rebuilding does not
+    ''' Runs on a thread-pool thread once a minute; a tick that is still rebuilding does not
     ''' stop the next tick from starting. Which of REFRESH_DAYS and REFRESH_TIME are empty selects
     ''' the mode: neither set means off, time only means daily, days only means 03:01 on those days,
     ''' and both set means those days at that time.

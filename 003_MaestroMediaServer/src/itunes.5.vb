@@ -449,8 +449,8 @@ tempplaylist.Tracks(a).Name
             ' The cache file name is misc.filecode of the lowercased artist and album joined, so
             ' one album maps to one file whatever its letter case.
             Dim uniquename As String = misc.filecode(LCase(art & alb))
-            Dim temppath As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\_temp\"
-            imagepath = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\" & uniquename & ".jpg"
+            Dim temppath As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/_temp/"
+            imagepath = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/" & uniquename & ".jpg"
             imageurl = "/homeface/modules/music/_albumimages/" & uniquename & ".jpg"
 
             ' An existing file is served as is; artwork is extracted only when the file is
@@ -489,8 +489,8 @@ tempplaylist.Tracks(a).Name
             Dim imagepath As String
             Dim imageurl As String
             Dim uniquename As String = misc.filecode(LCase(art & alb))
-            Dim temppath As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\_temp\"
-            imagepath = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\" & uniquename & ".jpg"
+            Dim temppath As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/_temp/"
+            imagepath = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/" & uniquename & ".jpg"
             imageurl = "/homeface/modules/music/_albumimages/" & uniquename & ".jpg"
 
             If File.Exists(imagepath) Then
@@ -514,10 +514,10 @@ tempplaylist.Tracks(a).Name
             Dim t As String = ""
             Dim art As String
             Dim alb As String
-            Dim temppath As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\_temp\"
+            Dim temppath As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/_temp/"
             ' Always writes the single infoview.jpg with the "center" layout, regenerating it on
             ' every call without checking for an existing file.
-            Dim imagepath As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\infoview.jpg"
+            Dim imagepath As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/infoview.jpg"
             Dim imageurl As String = "/homeface/modules/music/_albumimages/infoview.jpg"
 
             Dim looptime As Integer = 0
@@ -570,7 +570,7 @@ tempplaylist.Tracks(a).Name
 
         Public Function getBaseImageByAlbum(ByVal art As String, ByVal alb As String, ByVal id As String, ByVal typ As String, ByVal saveto As String, ByVal sendback As String)
             Dim t As String = ""
-            Dim temppath As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\_temp\"
+            Dim temppath As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/_temp/"
 
             Dim i As Integer = 0
             Dim j As Integer = 0

@@ -14,7 +14,7 @@ Partial Module itunes
             Dim myImage As Image
             Dim i As Integer
             Dim filename As String
-            filename = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\_temp\"
+            filename = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/_temp/"
             i = 0
             ptrCmd = ""
             Dim j As Integer

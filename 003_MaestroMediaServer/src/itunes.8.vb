@@ -128,25 +128,7 @@ Partial Module itunes
             Else
                 resp = resp & "&sendstatus=failure"
             End If
-            HSPI.hs.writelog("INFO", "Saving Settings To Database")
-            ' The folder must exist before the settings file is written into it.
-            If Not Directory.Exists(HSPI.hs.getAppPath & "/config/maestromusic") Then
-                Directory.CreateDirectory(HSPI.hs.getAppPath & "/config/maestromusic")
-            End If
-            ' Each line holds a list name, ten pipe characters, and the serialized list, and lines
-            ' end with CRLF.
-            Dim tstr
-            tstr = ""
-            tstr = tstr & "artistlist" & "||||||||||" & staticinfo.SerializeList(artistlist) & vbCrLf
-            tstr = tstr & "artistLetterlist" & "||||||||||" & staticinfo.SerializeList(artistLetterlist) & vbCrLf
-            tstr = tstr & "albumLetterlist" & "||||||||||" & staticinfo.SerializeList(albumLetterlist) & vbCrLf
-            tstr = tstr & "albumlist" & "||||||||||" & staticinfo.SerializeList(albumlist) & vbCrLf
-            tstr = tstr & "genrelist" & "||||||||||" & staticinfo.SerializeList(genrelist) & vbCrLf
-            tstr = tstr & "genreartists" & "||||||||||" & staticinfo.SerializeHash(genreartists) & vbCrLf
-            tstr = tstr & "playlistart" & "||||||||||" & staticinfo.SerializeArtHash(playlistart) & vbCrLf
-            tstr = tstr & "trackdb" & "||||||||||" & staticinfo.SerializeHash(trackdb) & vbCrLf
-
-            staticinfo.writeFile(tstr)
+            saveStaticLists()
             Return resp
         End Function
 

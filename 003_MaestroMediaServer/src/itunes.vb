@@ -303,7 +303,7 @@ Partial Module itunes
                     removePastImages()
                     ' All image files for the current, next and previous tracks are written to one
                     ' fixed folder, and webpath is the URL of that same folder for the panels.
-                    Dim imagepath As String = hs.getAppPath & "\html\homeface\modules\music\_images\"
+                    Dim imagepath As String = hs.getAppPath & "/html/homeface/modules/music/_images/"
                     Dim webpath As String = "/homeface/modules/music/_images/"
                     Dim track As iTunesLib.IITTrack
                     Dim n, foundart As Integer

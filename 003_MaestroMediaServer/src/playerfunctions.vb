@@ -198,76 +198,85 @@ Partial Public Class playerfunctions
             artistlist_tv.Sort()
             albumlist_tv.Sort()
             genrelist_tv.Sort()
-            HSPI.hs.writelog("INFO", "Saving Settings To Database")
-            ' The config folder is created first so the settings file has somewhere to be written.
-            If Not Directory.Exists(HSPI.hs.getAppPath & "/config/maestromusic") Then
-                Directory.CreateDirectory(HSPI.hs.getAppPath & "/config/maestromusic")
-            End If
-            Dim temp As Object = ""
-            temp = ""
-            ' Each entry is one CRLF-terminated line. The entry name comes first, then ten pipes,
-            ' then the serialized value.
-            temp = temp & "artistlist_all" & "||||||||||" & SerializeList(artistlist_all) & vbCrLf
-            temp = temp & "artistLetterlist_all" & "||||||||||" & SerializeList(artistLetterlist_all) & vbCrLf
-            temp = temp & "albumLetterlist_all" & "||||||||||" & SerializeList(albumLetterlist_all) & vbCrLf
-            temp = temp & "albumlist_all" & "||||||||||" & SerializeList(albumlist_all) & vbCrLf
-            temp = temp & "genrelist_all" & "||||||||||" & SerializeList(genrelist_all) & vbCrLf
-            temp = temp & "genreartists_all" & "||||||||||" & SerializeHash(genreartists_all) & vbCrLf
-
-            temp = temp & "artistlist_music" & "||||||||||" & SerializeList(artistlist_music) & vbCrLf
-            temp = temp & "artistLetterlist_music" & "||||||||||" & SerializeList(artistLetterlist_music) & vbCrLf
-            temp = temp & "albumLetterlist_music" & "||||||||||" & SerializeList(albumLetterlist_music) & vbCrLf
-            temp = temp & "albumlist_music" & "||||||||||" & SerializeList(albumlist_music) & vbCrLf
-            temp = temp & "genrelist_music" & "||||||||||" & SerializeList(genrelist_music) & vbCrLf
-            temp = temp & "genreartists_music" & "||||||||||" & SerializeHash(genreartists_music) & vbCrLf
-
-            ' The stored names spell out "musicvideos" even though the variables say musicvids.
-            ' Anything reading the file looks entries up by these names.
-            temp = temp & "artistlist_musicvideos" & "||||||||||" & SerializeList(artistlist_musicvids) & vbCrLf
-            temp = temp & "artistLetterlist_musicvideos" & "||||||||||" & SerializeList(artistLetterlist_musicvids) & vbCrLf
-            temp = temp & "albumLetterlist_musicvideos" & "||||||||||" & SerializeList(albumLetterlist_musicvids) & vbCrLf
-            temp = temp & "albumlist_musicvideos" & "||||||||||" & SerializeList(albumlist_musicvids) & vbCrLf
-            temp = temp & "genrelist_musicvideos" & "||||||||||" & SerializeList(genrelist_musicvids) & vbCrLf
-            temp = temp & "genreartists_musicvideos" & "||||||||||" & SerializeHash(genreartists_musicvids) & vbCrLf
-
-            temp = temp & "artistlist_movies" & "||||||||||" & SerializeList(artistlist_movies) & vbCrLf
-            temp = temp & "artistLetterlist_movies" & "||||||||||" & SerializeList(artistLetterlist_movies) & vbCrLf
-            temp = temp & "albumLetterlist_movies" & "||||||||||" & SerializeList(albumLetterlist_movies) & vbCrLf
-            temp = temp & "albumlist_movies" & "||||||||||" & SerializeList(albumlist_movies) & vbCrLf
-            temp = temp & "genrelist_movies" & "||||||||||" & SerializeList(genrelist_movies) & vbCrLf
-            temp = temp & "genreartists_movies" & "||||||||||" & SerializeHash(genreartists_movies) & vbCrLf
-
-            temp = temp & "artistlist_tv" & "||||||||||" & SerializeList(artistlist_tv) & vbCrLf
-            temp = temp & "artistLetterlist_tv" & "||||||||||" & SerializeList(artistLetterlist_tv) & vbCrLf
-            temp = temp & "albumLetterlist_tv" & "||||||||||" & SerializeList(albumLetterlist_tv) & vbCrLf
-            temp = temp & "albumlist_tv" & "||||||||||" & SerializeList(albumlist_tv) & vbCrLf
-            temp = temp & "genrelist_tv" & "||||||||||" & SerializeList(genrelist_tv) & vbCrLf
-            temp = temp & "genreartists_tv" & "||||||||||" & SerializeHash(genreartists_tv) & vbCrLf
-
-            temp = temp & "librarytype" & "||||||||||" & librarytype & vbCrLf
-
-            temp = temp & "hasmusic" & "||||||||||" & hasmusic.ToString & vbCrLf
-            temp = temp & "hasmusicvids" & "||||||||||" & hasmusicvids.ToString & vbCrLf
-            temp = temp & "hasmovies" & "||||||||||" & hasmovies.ToString & vbCrLf
-            temp = temp & "hastv" & "||||||||||" & hastv.ToString & vbCrLf
-
-            ' Track-keyed tables (types, playlist art, ids and the spot_ values) are written with
-            ' SerializeArtHash. The lists use SerializeList, and the genre tables use
-            ' SerializeHash.
-            temp = temp & "tracktypes" & "||||||||||" & SerializeArtHash(tracktypes) & vbCrLf
-            temp = temp & "playlistart" & "||||||||||" & SerializeArtHash(playlistart) & vbCrLf
-            temp = temp & "trackdb" & "||||||||||" & SerializeArtHash(trackdb) & vbCrLf
-
-            temp = temp & "spot_rtng" & "||||||||||" & SerializeArtHash(spot_rtng) & vbCrLf
-            temp = temp & "spot_gnr" & "||||||||||" & SerializeArtHash(spot_gnr) & vbCrLf
-            temp = temp & "spot_yr" & "||||||||||" & SerializeArtHash(spot_yr) & vbCrLf
-            temp = temp & "spot_bpm" & "||||||||||" & SerializeArtHash(spot_bpm) & vbCrLf
-            ' Written last. The next load restores the resume point that the check at the top
-            ' compares against.
-            temp = temp & "tracknumb" & "||||||||||" & tracknumb & vbCrLf
-            writeFile(temp)
+            saveStaticLists()
             HSPI.hs.writelog("MAESTRO INFO", "Done Adding Tracks")
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes every cached list, table and flag to static.out under the names readSettingsFromFile
+    ''' reads back.
+    ''' </summary>
+    Public Sub saveStaticLists()
+        On Error Resume Next
+        HSPI.hs.writelog("INFO", "Saving Settings To Database")
+        ' The config folder is created first so the settings file has somewhere to be written.
+        If Not Directory.Exists(HSPI.hs.getAppPath & "/config/maestromusic") Then
+            Directory.CreateDirectory(HSPI.hs.getAppPath & "/config/maestromusic")
+        End If
+        Dim temp As Object = ""
+        temp = ""
+        ' Each entry is one CRLF-terminated line. The entry name comes first, then ten pipes,
+        ' then the serialized value.
+        temp = temp & "artistlist_all" & "||||||||||" & SerializeList(artistlist_all) & vbCrLf
+        temp = temp & "artistLetterlist_all" & "||||||||||" & SerializeList(artistLetterlist_all) & vbCrLf
+        temp = temp & "albumLetterlist_all" & "||||||||||" & SerializeList(albumLetterlist_all) & vbCrLf
+        temp = temp & "albumlist_all" & "||||||||||" & SerializeList(albumlist_all) & vbCrLf
+        temp = temp & "genrelist_all" & "||||||||||" & SerializeList(genrelist_all) & vbCrLf
+        temp = temp & "genreartists_all" & "||||||||||" & SerializeHash(genreartists_all) & vbCrLf
+
+        temp = temp & "artistlist_music" & "||||||||||" & SerializeList(artistlist_music) & vbCrLf
+        temp = temp & "artistLetterlist_music" & "||||||||||" & SerializeList(artistLetterlist_music) & vbCrLf
+        temp = temp & "albumLetterlist_music" & "||||||||||" & SerializeList(albumLetterlist_music) & vbCrLf
+        temp = temp & "albumlist_music" & "||||||||||" & SerializeList(albumlist_music) & vbCrLf
+        temp = temp & "genrelist_music" & "||||||||||" & SerializeList(genrelist_music) & vbCrLf
+        temp = temp & "genreartists_music" & "||||||||||" & SerializeHash(genreartists_music) & vbCrLf
+
+        ' The stored names spell out "musicvideos" even though the variables say musicvids.
+        ' Anything reading the file looks entries up by these names.
+        temp = temp & "artistlist_musicvideos" & "||||||||||" & SerializeList(artistlist_musicvids) & vbCrLf
+        temp = temp & "artistLetterlist_musicvideos" & "||||||||||" & SerializeList(artistLetterlist_musicvids) & vbCrLf
+        temp = temp & "albumLetterlist_musicvideos" & "||||||||||" & SerializeList(albumLetterlist_musicvids) & vbCrLf
+        temp = temp & "albumlist_musicvideos" & "||||||||||" & SerializeList(albumlist_musicvids) & vbCrLf
+        temp = temp & "genrelist_musicvideos" & "||||||||||" & SerializeList(genrelist_musicvids) & vbCrLf
+        temp = temp & "genreartists_musicvideos" & "||||||||||" & SerializeHash(genreartists_musicvids) & vbCrLf
+
+        temp = temp & "artistlist_movies" & "||||||||||" & SerializeList(artistlist_movies) & vbCrLf
+        temp = temp & "artistLetterlist_movies" & "||||||||||" & SerializeList(artistLetterlist_movies) & vbCrLf
+        temp = temp & "albumLetterlist_movies" & "||||||||||" & SerializeList(albumLetterlist_movies) & vbCrLf
+        temp = temp & "albumlist_movies" & "||||||||||" & SerializeList(albumlist_movies) & vbCrLf
+        temp = temp & "genrelist_movies" & "||||||||||" & SerializeList(genrelist_movies) & vbCrLf
+        temp = temp & "genreartists_movies" & "||||||||||" & SerializeHash(genreartists_movies) & vbCrLf
+
+        temp = temp & "artistlist_tv" & "||||||||||" & SerializeList(artistlist_tv) & vbCrLf
+        temp = temp & "artistLetterlist_tv" & "||||||||||" & SerializeList(artistLetterlist_tv) & vbCrLf
+        temp = temp & "albumLetterlist_tv" & "||||||||||" & SerializeList(albumLetterlist_tv) & vbCrLf
+        temp = temp & "albumlist_tv" & "||||||||||" & SerializeList(albumlist_tv) & vbCrLf
+        temp = temp & "genrelist_tv" & "||||||||||" & SerializeList(genrelist_tv) & vbCrLf
+        temp = temp & "genreartists_tv" & "||||||||||" & SerializeHash(genreartists_tv) & vbCrLf
+
+        temp = temp & "librarytype" & "||||||||||" & librarytype & vbCrLf
+
+        temp = temp & "hasmusic" & "||||||||||" & hasmusic.ToString & vbCrLf
+        temp = temp & "hasmusicvids" & "||||||||||" & hasmusicvids.ToString & vbCrLf
+        temp = temp & "hasmovies" & "||||||||||" & hasmovies.ToString & vbCrLf
+        temp = temp & "hastv" & "||||||||||" & hastv.ToString & vbCrLf
+
+        ' Track-keyed tables (types, playlist art, ids and the spot_ values) are written with
+        ' SerializeArtHash. The lists use SerializeList, and the genre tables use
+        ' SerializeHash.
+        temp = temp & "tracktypes" & "||||||||||" & SerializeArtHash(tracktypes) & vbCrLf
+        temp = temp & "playlistart" & "||||||||||" & SerializeArtHash(playlistart) & vbCrLf
+        temp = temp & "trackdb" & "||||||||||" & SerializeArtHash(trackdb) & vbCrLf
+
+        temp = temp & "spot_rtng" & "||||||||||" & SerializeArtHash(spot_rtng) & vbCrLf
+        temp = temp & "spot_gnr" & "||||||||||" & SerializeArtHash(spot_gnr) & vbCrLf
+        temp = temp & "spot_yr" & "||||||||||" & SerializeArtHash(spot_yr) & vbCrLf
+        temp = temp & "spot_bpm" & "||||||||||" & SerializeArtHash(spot_bpm) & vbCrLf
+        ' Written last. The next load restores the resume point that addNewToStaticLists
+        ' compares against.
+        temp = temp & "tracknumb" & "||||||||||" & tracknumb & vbCrLf
+        writeFile(temp)
     End Sub
 
 End Class
