@@ -37,13 +37,17 @@ Public Module MediaLibrary
         Assert.Equal("&sendstatus=success", Ask("refreshlibrary"))
     End Sub
 
+    ''' <summary>The id the Windows Media Player stand-in gives the n-th track of the file.</summary>
+    Public Function WmpId(ByVal n As Integer) As String
+        Return "{" & n.ToString("D8") & "-0000-0000-0000-000000000000}"
+    End Function
+
     ''' <summary>A command as maestro_webserver hands it on: the name, then its values in order.</summary>
     Public Function Ask(ByVal ParamArray v() As String) As String
         Dim a(9) As String
         For i As Integer = 0 To 9
             a(i) = If(i < v.Length, v(i), "")
         Next
-        Dim r As String = HSPI.processRequest(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), a(9))
-        Return r
+        Return HSPI.processRequest(a(0), a(1), a(2), a(3), a(4), a(5), a(6), a(7), a(8), a(9))
     End Function
 End Module

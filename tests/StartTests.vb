@@ -7,6 +7,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub StartBringsThePlayerUp()
+        Maestro_Media_Server.My.MySettings.Default.player = "itunes"
         HSPI.start()
         Assert.Equal("itunes", HSPI.getPlayer())
         Assert.NotNull(HSPI.mlibrary)

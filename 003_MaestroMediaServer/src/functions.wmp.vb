@@ -46,7 +46,7 @@ Partial Module wmp
         Public loading As Boolean = False
         Public trackdb As System.Collections.Hashtable = New System.Collections.Hashtable
         Public tracktypes As System.Collections.Hashtable = New System.Collections.Hashtable
-        Public tracknumb As Integer = 0
+        Public tracknumb As String = "0"
         Public spot_gnr As System.Collections.Hashtable
         Public spot_yr As System.Collections.Hashtable
         Public spot_bpm As System.Collections.Hashtable

@@ -98,7 +98,7 @@ Partial Module wmp
 
                     ' The index of the first entry whose author, album and name match the current
                     ' track is the fallback start point. If nothing matches, it stays 0.
-                    For x As Integer = 1 To itapp.currentPlaylist.count
+                    For x As Integer = 0 To itapp.currentPlaylist.count - 1
                         Dim mnew As IWMPMedia = itapp.currentPlaylist.Item(x)
                         Dim mold As IWMPMedia = getCurrentMedia()
                         If mnew.getItemInfo("Author") = mold.getItemInfo("Author") And mnew.getItemInfo("Album") = mold.getItemInfo("Album") And mnew.name = mold.name Then

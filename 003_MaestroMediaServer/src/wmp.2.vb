@@ -93,7 +93,7 @@ Partial Module wmp
             ' They only skip repeated adjacent work, and the Contains checks still dedupe.
             coll = itapp.mediaCollection.getByAttribute("MediaType", "audio")
             track = coll.count
-            For ind = 1 To coll.count
+            For ind = 0 To coll.count - 1
                 Dim tmp_rtng, tmp_mtdt_rtng As Integer
                 Dim tmp_srcurl As String
                 Dim tmp_bpm As Integer
@@ -217,10 +217,9 @@ Partial Module wmp
             Next
 
             coll = itapp.mediaCollection.getByAttribute("MediaType", "video")
-            ' The total counts audio plus video items. It is saved as tracknumb.
-            track = track + coll.count
+            ' The audio and video counts are saved together as tracknumb.
 
-            For ind = 1 To coll.count
+            For ind = 0 To coll.count - 1
                 Dim tmp_rtng, tmp_mtdt_rtng As Integer
                 Dim tmp_srcurl As String
                 Dim tmp_bpm As Integer
@@ -330,7 +329,7 @@ Partial Module wmp
 
             ' Playlist artwork is rebuilt from scratch. A repeated playlist name makes Add throw,
             ' so the first playlist with that name keeps its artwork.
-            tracknumb = track
+            tracknumb = track & ":" & coll.count
             playlistart = New Hashtable
             playlistart.Clear()
             mycoll = itapp.mediaCollection.getByAttribute("MediaType", "playlist")
@@ -403,8 +402,8 @@ Partial Module wmp
             infstr = infstr & "spot_gnr" & "||||||||||" & staticinfo.SerializeArtHash(tmp_spot_gnr) & vbCrLf
             infstr = infstr & "spot_yr" & "||||||||||" & staticinfo.SerializeArtHash(tmp_spot_yr) & vbCrLf
             infstr = infstr & "spot_bpm" & "||||||||||" & staticinfo.SerializeArtHash(tmp_spot_bpm) & vbCrLf
-            ' tracknumb is written as a plain number, for example 1200 audio and 30 video items
-            ' give "1200||||||||||1230" after the separator.
+            ' tracknumb holds both counts, for example 1200 audio and 30 video items give
+            ' "1200:30" after the separator.
             infstr = infstr & "tracknumb" & "||||||||||" & tracknumb & vbCrLf
 
             Call staticinfo.writeFile(infstr)
@@ -435,7 +434,7 @@ Partial Module wmp
             spot_gnr = tmp_spot_gnr
             spot_yr = tmp_spot_yr
             spot_bpm = tmp_spot_bpm
-
+            tracktypes = tmp_tracktypes
 
             indexrun = False
             setLibraryType(getLibraryType)

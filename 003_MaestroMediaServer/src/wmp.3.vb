@@ -19,10 +19,10 @@ Partial Module wmp
             On Error Resume Next
             Dim trackcount As Integer = 0
             Dim vidcount As Integer = 0
-            ' tracknumb holds both counts from the last run, written below as the music count,
-            ' five zeros, then the video count; element 0 is the music count and element 1 the
-            ' video count.
-            Dim currentstart As String() = CStr(tracknumb).Split("0")
+            ' tracknumb holds both counts from the last run, written below as the music count, a
+            ' colon, then the video count; element 0 is the music count and element 1 the video
+            ' count (0 when only a total was stored).
+            Dim currentstart As String() = (tracknumb & ":0").Split(":"c)
             trackcount = CType(currentstart(0), Integer)
             vidcount = CType(currentstart(1), Integer)
             Dim i As Integer = 0
@@ -348,8 +348,8 @@ Partial Module wmp
             End If
 
             ' Both counts are packed into one value for the next run, e.g. 57 music items and 3
-            ' videos give "57000003".
-            tracknumb = trackcount & "00000" & vidcount
+            ' videos give "57:3".
+            tracknumb = trackcount & ":" & vidcount
 
 
             'sort loaded media data
@@ -367,6 +367,18 @@ Partial Module wmp
             albumlist_movies.Sort()
             genrelist_movies.Sort()
 
+            saveStaticLists()
+
+            ' Logged after the write call returns.
+            HSPI.hs.writelog("MAESTRO INFO", "Done Adding Tracks")
+        End Sub
+
+        ''' <summary>
+        ''' Writes every cached list, table and count to static.out under the names
+        ''' readSettingsFromFile reads back.
+        ''' </summary>
+        Sub saveStaticLists()
+            On Error Resume Next
             HSPI.hs.writelog("INFO", "Saving Settings To Database")
 
             ' Makes sure the config folder exists under the application path before the data is
@@ -426,9 +438,6 @@ Partial Module wmp
 
             ' The file content is handed over in one call, built from the full text above.
             staticinfo.writeFile(staticinfostring)
-
-            ' Logged after the write call returns.
-            HSPI.hs.writelog("MAESTRO INFO", "Done Adding Tracks")
         End Sub
 
     End Class

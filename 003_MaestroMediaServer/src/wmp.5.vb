@@ -269,7 +269,7 @@ Partial Module wmp
                 If lt = "movies" Then
                     Dim tmpimg As String = ""
                     nt = itapp.mediaCollection.getByName(sd(num))
-                    For x = 1 To nt.count
+                    For x = 0 To nt.count - 1
                         ' Only the first movie found under the name supplies the id and image.
                         ' Rows with no movie get neither.
                         If getTrackType(nt.Item(x).getItemInfo("TrackingID")) = "movie" Then

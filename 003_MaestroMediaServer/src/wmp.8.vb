@@ -77,25 +77,7 @@ Partial Module wmp
             End If
 
             ' The whole index is rewritten on both the success and failure paths.
-            HSPI.hs.writelog("INFO", "Saving Settings To Database")
-
-            If Not Directory.Exists(HSPI.hs.getAppPath & "/config/maestromusic") Then
-                Directory.CreateDirectory(HSPI.hs.getAppPath & "/config/maestromusic")
-            End If
-            ' Each record is the name, ten pipe characters, the serialized value, then CRLF.
-            result = ""
-            result &= "artistlist" & "||||||||||" & staticinfo.SerializeList(artistlist) & vbCrLf
-            result &= "artistLetterlist" & "||||||||||" & staticinfo.SerializeList(artistLetterlist) & vbCrLf
-            result &= "albumLetterlist" & "||||||||||" & staticinfo.SerializeList(albumLetterlist) & vbCrLf
-            result &= "albumlist" & "||||||||||" & staticinfo.SerializeList(albumlist) & vbCrLf
-            result &= "genrelist" & "||||||||||" & staticinfo.SerializeList(genrelist) & vbCrLf
-
-            result &= "genreartists" & "||||||||||" & staticinfo.SerializeHash(genreartists) & vbCrLf
-
-            result &= "playlistart" & "||||||||||" & staticinfo.SerializeArtHash(playlistart) & vbCrLf
-            result &= "trackdb" & "||||||||||" & vbCrLf
-
-            staticinfo.writeFile(result)
+            saveStaticLists()
 
             Return msg
 

@@ -277,7 +277,8 @@ namespace WMPLib
 	{
 		public static readonly List<Playlist> Playlists = new List<Playlist>();
 		public static readonly Dictionary<string, bool> Modes = new Dictionary<string, bool>();
-		public static Playlist List;
+		// The player always has a current playlist, empty until one is set.
+		public static Playlist List = new Playlist("", new IWMPMedia[0]);
 		public static IWMPMedia Current;
 		public static WMPPlayState State = WMPPlayState.wmppsStopped;
 		public static double Position;
@@ -305,13 +306,13 @@ namespace WMPLib
 			set
 			{
 				Playlist p = (Playlist)value;
-				Player.List = p == null || !p.Items.Any(m => ((Media)m).List != null) ? p : new Playlist(value.name, ((Playlist)value).Items.SelectMany(m => ((Media)m).List != null ? ((Media)m).List.Items : new List<IWMPMedia> { m }));
-				Player.Current = value != null && value.count > 0 ? value[0] : null;
+				Player.List = p == null ? new Playlist("", new IWMPMedia[0]) : !p.Items.Any(m => ((Media)m).List != null) ? p : new Playlist(value.name, ((Playlist)value).Items.SelectMany(m => ((Media)m).List != null ? ((Media)m).List.Items : new List<IWMPMedia> { m }));
+				Player.Current = Player.List.count > 0 ? Player.List[0] : null;
 				Player.State = WMPPlayState.wmppsStopped;
 				Player.Position = 0;
 			}
 		}
 
-		public void close() { new Controls().stop(); Player.Current = null; Player.List = null; }
+		public void close() { new Controls().stop(); Player.Current = null; Player.List = new Playlist("", new IWMPMedia[0]); }
 	}
 }
