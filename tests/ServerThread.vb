@@ -36,8 +36,13 @@ Public Class ServerThread
             WindowsFormsSynchronizationContext.AutoInstall = False
             Do
                 SynchronizationContext.SetSynchronizationContext(Me)
-                If Work.TryTake(a, 20) Then a()
-                Application.DoEvents()
+                Try
+                    If Work.TryTake(a, 20) Then a()
+                    Application.DoEvents()
+                Catch ex As Exception
+                    ' A handler's failure is shown, and the thread goes on serving.
+                    Console.WriteLine(ex)
+                End Try
             Loop
         End Sub
     End Class
@@ -69,6 +74,11 @@ Public Class ServerThread
 
     Public Sub [Stop]()
         OnUi(Sub() ws.serv.Stop())
+    End Sub
+
+    ''' <summary>Clicks a control (the dialogs' buttons are pictures) as a user would.</summary>
+    Public Shared Sub Press(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
 
     Public Shared Function FreePort() As Integer

@@ -78,6 +78,11 @@ Public Class addserver
     End Sub
 
     Public Sub setName(ByVal nm As String)
+        ' servercheck answers from its worker and timer threads.
+        If InvokeRequired Then
+            Invoke(New Action(Of String)(AddressOf setName), nm)
+            Return
+        End If
         Try
             sc = Nothing
             servername.Text = nm

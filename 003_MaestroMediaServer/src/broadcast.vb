@@ -12,7 +12,13 @@ Public Class broadcast
 
         On Error Resume Next
         Dim boo As Boolean = My.Settings.bcast
-
+        If boo = False Then Exit Sub
+        stopcast()
+        ' Announces this server every five seconds.
+        th = New System.Windows.Forms.Timer()
+        th.Interval = 5000
+        AddHandler th.Tick, AddressOf brdcast
+        th.Start()
     End Sub
 
     ''' <summary>
@@ -35,9 +41,8 @@ Public Class broadcast
             Try
                 s = New UdpClient
 
-                ' ipaddy is also the port, so it must parse as an integer from 0 to 65535, or
-                ' nothing is sent.
-                s.Connect(New IPEndPoint(MMS.getIP(), CInt(My.Settings.ipaddy)))
+                ' Sent to the port broadcastlistener listens on.
+                s.Connect(New IPEndPoint(MMS.getIP(), 69))
                 len = s.Send(send, send.Length)
 
 
@@ -62,6 +67,9 @@ Public Class broadcast
     Public Shared Sub stopcast()
 
         On Error Resume Next
+        th.Stop()
+        th.Dispose()
+        th = Nothing
 
     End Sub
 

@@ -202,6 +202,11 @@ Public Class servers
     ''' replaced.
     ''' </summary>
     Public Sub addName(ByVal ip As String, ByVal port As String, ByVal nm As String)
+        ' servercheck answers from its worker and timer threads.
+        If InvokeRequired Then
+            Invoke(New Action(Of String, String, String)(AddressOf addName), ip, port, nm)
+            Return
+        End If
         If oldip = "" Then
             Try
                 Dim serv As String = ""
