@@ -39,7 +39,7 @@ Public Class ServerThread
                 Try
                     If Work.TryTake(a, 20) Then a()
                     Application.DoEvents()
-                Catch ex As Exception
+                Catch ex As Exception When Not TypeOf ex Is ThreadAbortException
                     ' A handler's failure is shown, and the thread goes on serving.
                     Console.WriteLine(ex)
                 End Try
@@ -73,12 +73,12 @@ Public Class ServerThread
     End Sub
 
     Public Sub [Stop]()
-        OnUi(Sub() ws.serv.Stop())
+        OnUi(Sub() If ws.serv IsNot Nothing Then ws.serv.Stop())
     End Sub
 
-    ''' <summary>Clicks a control (the dialogs' buttons are pictures) as a user would.</summary>
-    Public Shared Sub Press(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    ''' <summary>Clicks a control or menu item (the dialogs' buttons are pictures) as a user would.</summary>
+    Public Shared Sub Press(ByVal c As Object)
+        c.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(c, {EventArgs.Empty})
     End Sub
 
     Public Shared Function FreePort() As Integer

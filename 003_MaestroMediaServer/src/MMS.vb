@@ -171,9 +171,9 @@ Partial Public Class MMS
     End Sub
 
     ''' <summary>
-    ''' While doneclosing is False, a close request is cancelled and turned into a minimize, the
-    ''' library is killed and the web server is ended. closeapp becomes True whenever ws_end does
-    ''' not throw; its return value is not kept.
+    ''' While doneclosing is False, the window is minimized, the library is killed and the web
+    ''' server is ended. closeapp becomes True whenever ws_end does not throw (its return value is
+    ''' not kept), and the close then goes on with doneclosing set.
     ''' </summary>
     Private Sub MMS_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim closeapp As Boolean = False
@@ -195,8 +195,12 @@ Partial Public Class MMS
         Catch ex As Exception
             MsgBox("Error Exiting The Maestro Web Server: " & ex.Message, MsgBoxStyle.Critical)
         End Try
+        ' This same close then goes on with doneclosing set (a second Close from inside the
+        ' handler would not raise FormClosing again).
         If closeapp = True Then
-            Me.Close()
+            doneclosing = True
+            e.Cancel = False
+            MMS_FormClosing(sender, e)
         End If
     End Sub
 
@@ -262,8 +266,9 @@ Partial Public Class MMS
 #Region "Tray Icon Context Menu"
 
     Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
-        Me.Visible = True
+        ' Restored before it is shown: shown minimized, MMS_Resize would hide it again.
         Me.WindowState = FormWindowState.Normal
+        Me.Visible = True
         Me.Focus()
         Me.ShowInTaskbar = True
     End Sub

@@ -82,7 +82,7 @@ Public Class UPDATER
 
         End Try
         Try
-            Dim uri As New Uri("http://www.updates.example/Downloads/_updateinfo/mms.txt")
+            Dim uri As New Uri(My.Settings.updateaddress)
             Dim Request As HttpWebRequest = WebRequest.Create(uri)
             Request.Timeout = 5000
             Dim Response As HttpWebResponse = Request.GetResponse()

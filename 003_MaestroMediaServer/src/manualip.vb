@@ -8,7 +8,7 @@ Public Class manualip
     Dim manselect As Boolean = False
 
     Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+        pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
 
     End Sub
 
@@ -43,14 +43,14 @@ Public Class manualip
     ''' pl1 and pl2 act as a radio pair. Each click swaps both images and sets manselect to match.
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
-        pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-        pl2.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+        pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+        pl2.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         manselect = False
     End Sub
 
     Private Sub pl2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl2.Click
-        pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-        pl2.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+        pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+        pl2.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         manselect = True
     End Sub
 

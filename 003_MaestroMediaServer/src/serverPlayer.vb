@@ -10,16 +10,16 @@ Public Class serverPlayer
         ' Matching is exact and case-sensitive. Any other value shows both buttons unselected and
         ' leaves plyr empty.
         If temp = "itunes" Then
-            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
             plyr = "itunes"
         ElseIf temp = "wmplayer" Then
-            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
             plyr = "wmplayer"
         Else
-            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
             plyr = ""
         End If
     End Sub
@@ -48,14 +48,14 @@ Public Class serverPlayer
     ''' radio group.
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
-        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         plyr = "itunes"
     End Sub
 
     Private Sub pl2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl2.Click
-        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         plyr = "wmplayer"
     End Sub
 End Class

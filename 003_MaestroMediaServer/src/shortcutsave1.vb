@@ -8,11 +8,11 @@ Public Class shortcutsave1
         ' Only the exact value "browser" selects Browser Window; any other stored value, empty
         ' included, shows Full Screen.
         If btype = "browser" Then
-            pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-            pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+            pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+            pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         Else
-            pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-            pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+            pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+            pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         End If
     End Sub
 
@@ -35,14 +35,14 @@ Public Class shortcutsave1
     ''' selected.
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
-        pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-        pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+        pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+        pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         btype = "browser"
     End Sub
 
     Private Sub pl2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl2.Click
-        pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-        pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+        pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+        pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         btype = "fullscreen"
     End Sub
 End Class

@@ -9,18 +9,18 @@ Public Class wizard3
         player = HSPI.getPlayer
 
         If player = "itunes" Then
-            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
             plyr = "itunes"
         ElseIf player = "wmplayer" Then
-            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
             plyr = "wmplayer"
         Else
             ' Any saved value other than "itunes" or "wmplayer" shows neither choice selected and
             ' leaves plyr empty.
-            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+            Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+            Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
             plyr = ""
         End If
 
@@ -47,14 +47,14 @@ Public Class wizard3
     ''' plyr together.
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
-        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         plyr = "itunes"
     End Sub
 
     Private Sub pl2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl2.Click
-        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+        Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+        Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         plyr = "wmplayer"
     End Sub
 

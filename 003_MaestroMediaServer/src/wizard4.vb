@@ -9,11 +9,11 @@ Public Class wizard4
         btype = My.Settings.browsertype
         ' Any setting other than "browser" shows Full Screen as selected.
         If btype = "browser" Then
-            pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-            pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+            pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+            pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         Else
-            pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-            pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+            pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+            pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         End If
     End Sub
     Private Sub okbut_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles okbut.Click
@@ -37,14 +37,14 @@ Public Class wizard4
     ''' pl1 and pl2 act as a radio pair, so each click redraws both images.
     ''' </summary>
     Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
-        pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
-        pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
+        pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
+        pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         btype = "browser"
     End Sub
 
     Private Sub pl2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl2.Click
-        pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_unselected.png")
-        pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "\server_graphics\radio_selected.png")
+        pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
+        pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         btype = "fullscreen"
     End Sub
 End Class

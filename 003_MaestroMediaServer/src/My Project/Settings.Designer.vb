@@ -10,8 +10,27 @@ Namespace My
 
         Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
 
+        ' With SaveMySettingsOnExit (Application.myapp) the settings are saved when the program
+        ' shuts down.
+        Private Shared addedHandler As Boolean
+        Private Shared addedHandlerLockObject As New Object
+
+        Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
+            If My.Application.SaveMySettingsOnExit Then
+                My.Settings.Save()
+            End If
+        End Sub
+
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
+                If Not addedHandler Then
+                    SyncLock addedHandlerLockObject
+                        If Not addedHandler Then
+                            AddHandler My.Application.Shutdown, AddressOf AutoSaveSettings
+                            addedHandler = True
+                        End If
+                    End SyncLock
+                End If
                 Return defaultInstance
             End Get
         End Property
@@ -124,6 +143,16 @@ Namespace My
             End Get
             Set(ByVal value As String)
                 Me("minicolor") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("http://www.updates.example/Downloads/_updateinfo/mms.txt")> _
+        Public Property updateaddress() As String
+            Get
+                Return CType(Me("updateaddress"), String)
+            End Get
+            Set(ByVal value As String)
+                Me("updateaddress") = value
             End Set
         End Property
     End Class
