@@ -23,26 +23,21 @@ Public Class MainWindowTests
         Return ServerThread.Ask("http://127.0.0.1:" & port & "/ping")
     End Function
 
-    ''' <summary>The form MMS opened with Show on the server's thread.</summary>
-    Private Function Opened(ByVal name As String) As Form
-        Return Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Name = name AndAlso f.Visible)
-    End Function
-
     <Fact>
     Public Sub NamePortAndPlayerAreChangedSavedAndTheServerMoves()
         Dim old As Integer = server.port
         Dim port As Integer = ServerThread.FreePort()
         server.OnUi(Sub()
                         ServerThread.Press(main.changebut1)
-                        Dim nameBox As serverName = Opened("serverName")
+                        Dim nameBox As serverName = ServerThread.Opened("serverName")
                         nameBox.entertext.Text = "Loft"
                         ServerThread.Press(nameBox.okbut)
                         ServerThread.Press(main.changebut2)
-                        Dim portBox As serverPort = Opened("serverPort")
+                        Dim portBox As serverPort = ServerThread.Opened("serverPort")
                         portBox.entertext.Text = CStr(port)
                         ServerThread.Press(portBox.okbut)
                         ServerThread.Press(main.changebut3)
-                        Dim playerBox As serverPlayer = Opened("serverPlayer")
+                        Dim playerBox As serverPlayer = ServerThread.Opened("serverPlayer")
                         ServerThread.Press(playerBox.pl2)
                         ServerThread.Press(playerBox.okbut)
                     End Sub)
@@ -60,7 +55,7 @@ Public Class MainWindowTests
         Assert.Null(Ping(old))
         server.OnUi(Sub()
                         ServerThread.Press(main.changebut1)
-                        Dim nameBox As serverName = Opened("serverName")
+                        Dim nameBox As serverName = ServerThread.Opened("serverName")
                         nameBox.entertext.Text = "Attic"
                         ServerThread.Press(nameBox.okbut)
                         ServerThread.Press(main.cancelbut)
@@ -75,12 +70,12 @@ Public Class MainWindowTests
         Dim warned As Boolean = False
         server.OnUi(Sub()
                         ServerThread.Press(main.manualipbut)
-                        Dim box As manualip = Opened("manualip")
+                        Dim box As manualip = ServerThread.Opened("manualip")
                         ServerThread.Press(box.pl2)
                         box.mip.Text = "192.0.2.77"
                         ServerThread.Press(box.okbut)
-                        warned = Opened("manualipwarn") IsNot Nothing
-                        ServerThread.Press(Opened("manualipwarn").Controls.Cast(Of Control).First(Function(c) c.Name = "okbut"))
+                        warned = ServerThread.Opened("manualipwarn") IsNot Nothing
+                        ServerThread.Press(ServerThread.Opened("manualipwarn").Controls.Cast(Of Control).First(Function(c) c.Name = "okbut"))
                         box.mip.Text = "127.0.0.1"
                         ServerThread.Press(box.okbut)
                     End Sub)
@@ -95,7 +90,7 @@ Public Class MainWindowTests
         Dim offered As Boolean = False
         server.OnUi(Sub()
                         GetType(MMS).GetMethod("checkIPAddress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, {Nothing, EventArgs.Empty})
-                        offered = Opened("shortcutupdate") IsNot Nothing
+                        offered = ServerThread.Opened("shortcutupdate") IsNot Nothing
                     End Sub)
         Assert.Equal("127.0.0.1", settings.ipaddress)
         Assert.True(offered)
@@ -103,20 +98,10 @@ Public Class MainWindowTests
         Assert.Equal("here", Ping(server.port))
     End Sub
 
-    ''' <summary>
-    ''' The window as it is once MMS_Load has run and the licence was accepted: showing it does not
-    ''' load it again (Mono keeps the Load handlers under Form.LoadEvent).
-    ''' </summary>
-    Private Sub AlreadyLoaded(ByVal f As Form)
-        Dim key As Object = GetType(Form).GetField("LoadEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim events As System.ComponentModel.EventHandlerList = GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
-        events.RemoveHandler(key, events(key))
-    End Sub
-
     <Fact>
     Public Sub TheTrayMenuShowsTheWindowAndClosesTheServer()
         server.OnUi(Sub()
-                        AlreadyLoaded(main)
+                        ServerThread.AlreadyLoaded(main)
                         ServerThread.Press(main.ToolStripMenuItem1)
                     End Sub)
         Assert.True(main.Visible)
@@ -169,13 +154,13 @@ Public Class MainWindowTests
             version = GetType(MMS).Assembly.GetName().Version.ToString()
             server.OnUi(Sub()
                             Dim same As New UPDATER(False)
-                            shown = Opened("updateshow") IsNot Nothing
+                            shown = ServerThread.Opened("updateshow") IsNot Nothing
                         End Sub)
             Assert.False(shown)
             version = "9.9.9.9"
             server.OnUi(Sub()
                             Dim newer As New UPDATER(False)
-                            shown = Opened("updateshow") IsNot Nothing
+                            shown = ServerThread.Opened("updateshow") IsNot Nothing
                         End Sub)
             Assert.True(shown)
         Finally

@@ -34,7 +34,7 @@ Public Class ServerThread
             Dim a As Action = Nothing
             ' Controls made here would put Mono's context in place of this one.
             WindowsFormsSynchronizationContext.AutoInstall = False
-            Do
+            Do Until Work.IsAddingCompleted
                 SynchronizationContext.SetSynchronizationContext(Me)
                 Try
                     If Work.TryTake(a, 20) Then a()
@@ -54,6 +54,11 @@ Public Class ServerThread
             t.SetApartmentState(ApartmentState.STA)
             t.IsBackground = True
             t.Start()
+            ' The thread ends by itself before the runner exits (Mono can fail aborting it).
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
+                                                               ui.Work.CompleteAdding()
+                                                               t.Join(2000)
+                                                           End Sub
         End If
         port = FreePort()
         OnUi(Sub()
@@ -79,6 +84,21 @@ Public Class ServerThread
     ''' <summary>Clicks a control or menu item (the dialogs' buttons are pictures) as a user would.</summary>
     Public Shared Sub Press(ByVal c As Object)
         c.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>The form of that name last opened with Show on the server's thread.</summary>
+    Public Shared Function Opened(ByVal name As String) As Form
+        Return Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Name = name AndAlso f.Visible)
+    End Function
+
+    ''' <summary>
+    ''' The window as it is once MMS_Load has run and the licence was accepted: showing it does not
+    ''' load it again (Mono keeps the Load handlers under Form.LoadEvent).
+    ''' </summary>
+    Public Shared Sub AlreadyLoaded(ByVal f As Form)
+        Dim key As Object = GetType(Form).GetField("LoadEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim events As System.ComponentModel.EventHandlerList = GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+        events.RemoveHandler(key, events(key))
     End Sub
 
     Public Shared Function FreePort() As Integer

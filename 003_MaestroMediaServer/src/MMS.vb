@@ -355,7 +355,7 @@ Partial Public Class MMS
     End Sub
 
     Public Sub wizardShowServerStart()
-        fullscreenwarn.Show()
+        wizard6.Show()
     End Sub
 
     Public Sub wizardShowLibraryLoad()
@@ -367,8 +367,9 @@ Partial Public Class MMS
     ''' is 50 s. The IP check and the updater start after the wizard finishes.
     ''' </summary>
     Public Sub wizardEnd(ByVal show As Boolean)
-        Me.Visible = True
+        ' Restored before it is shown, as from the tray menu.
         Me.WindowState = FormWindowState.Normal
+        Me.Visible = True
         Me.saveChanges()
         If show = True Then
             Me.showLoadingWarning()
@@ -408,7 +409,7 @@ Partial Public Class MMS
                 wizard6.Show()
             Else
                 CreateFullScreenShortCut()
-                fullscreenwarn.Show()
+                wizard4_2.Show()
             End If
             showServerAddress(Me.getIP.ToString, My.Settings.ipaddy)
         End If
@@ -423,11 +424,12 @@ Partial Public Class MMS
         Select Case My.Settings.browsertype
             Case "browser"
                 CreateBrowserShortCut()
+                wizard6.Show()
             Case Else
                 CreateFullScreenShortCut()
+                wizard4_2.Show()
         End Select
         showServerAddress(Me.getIP.ToString, My.Settings.ipaddy)
-        fullscreenwarn.Show()
     End Sub
 
 #End Region
@@ -607,7 +609,10 @@ Partial Public Class MMS
 
     Public Sub updateShortcutTypeAndSave(ByVal typ As String)
         My.Settings.browsertype = typ
-        If typ = "browser" Then
+        ' With several host addresses the user picks the one the shortcut opens.
+        If System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName).Length > 1 Then
+            shortcutsave2.Show()
+        ElseIf typ = "browser" Then
             CreateBrowserShortCut()
         Else
             CreateFullScreenShortCut()
@@ -673,7 +678,7 @@ Partial Public Class MMS
 #Region "Startup Button"
     Private Sub startupbut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles startupbut.Click
         Dim sSourcePath = System.Environment.GetFolderPath(Environment.SpecialFolder.Startup)
-        If System.IO.File.Exists(sSourcePath & "\MediaMaestro.lnk") Then
+        If System.IO.File.Exists(sSourcePath & "\Media Maestro LSX.lnk") Then
             serverstartask2.Show()
         Else
             serverstartask.Show()

@@ -21,9 +21,11 @@ namespace ShellLink
 
 		public void Save()
 		{
-			string dir = System.IO.Path.GetDirectoryName(file);
+			// The program names Windows paths; here their backslashes separate folders too.
+			string path = file.Replace('\\', System.IO.Path.DirectorySeparatorChar);
+			string dir = System.IO.Path.GetDirectoryName(path);
 			if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
-			File.WriteAllLines(file, new string[] {
+			File.WriteAllLines(path, new string[] {
 				"Path=" + Path, "Arguments=" + Arguments, "WorkingDirectory=" + WorkingDirectory,
 				"IconPath=" + IconPath, "IconIndex=" + IconIndex, "WindowStyle=" + WindowStyle });
 		}
