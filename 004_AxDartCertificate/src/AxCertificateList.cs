@@ -18,7 +18,7 @@ namespace AxDartCertificate
     [DesignTimeVisible(true)]
     [ClsidAttribute("{aa804471-0cb9-4ae3-b886-192560624193}")]
     [DefaultEvent("ClickEvent")]
-    public class AxCertificateList : AxHost
+    public partial class AxCertificateList : AxHost
     {
         private ICertificateList ocx;
         private AxCertificateListEventMulticaster eventMulticaster;
