@@ -174,7 +174,14 @@ Public Class MainWindowTests
                         main.sName.Text = "Porch"
                         ServerThread.Press(main.okbut)
                     End Sub)
-        settings.Save()
+        Dim color As String = settings.minicolor
+        ' The program saves its settings as it shuts down; what it saved is read back, read
+        ' settings as well as changed ones.
+        GetType(Maestro_Media_Server.My.MySettings).GetMethod("AutoSaveSettings", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {Nothing, EventArgs.Empty})
+        Dim saved As New Maestro_Media_Server.My.MySettings()
+        Assert.Equal("Porch", saved.servername)
+        Assert.Equal(CStr(server.port), saved.ipaddy)
+        Assert.Equal(color, saved.minicolor)
         settings.servername = "changed in memory"
         ' The first run's server gives its port up, as at the end of a run.
         server.Stop()
@@ -184,5 +191,6 @@ Public Class MainWindowTests
                         Record.Exception(Sub() again.Show())
                     End Sub)
         Assert.Equal("Porch", again.sName.Text)
+        Assert.Equal(CStr(server.port), again.sPort.Text)
     End Sub
 End Class

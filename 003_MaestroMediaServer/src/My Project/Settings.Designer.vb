@@ -17,6 +17,10 @@ Namespace My
 
         Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
             If My.Application.SaveMySettingsOnExit Then
+                ' Mono's provider writes a value only once it has been set: set each to itself.
+                For Each p As Global.System.Configuration.SettingsProperty In My.Settings.Properties
+                    My.Settings(p.Name) = My.Settings(p.Name)
+                Next
                 My.Settings.Save()
             End If
         End Sub
