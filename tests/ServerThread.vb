@@ -11,6 +11,8 @@ Public Class ServerThread
     ' (Mono's WindowsFormsSynchronizationContext can lose a second thread's calls).
     Private Shared ui As UiContext
 
+    Private Declare Sub ExitNow Lib "libc" Alias "_exit" (ByVal code As Integer)
+
     Private Class UiContext
         Inherits SynchronizationContext
         Public ReadOnly Work As New BlockingCollection(Of Action)
@@ -54,10 +56,13 @@ Public Class ServerThread
             t.SetApartmentState(ApartmentState.STA)
             t.IsBackground = True
             t.Start()
-            ' The thread ends by itself before the runner exits (Mono can fail aborting it).
+            ' The thread ends by itself before the runner exits, and the runner leaves with its
+            ' exit code at once: Mono can fail aborting the threads the program left running.
             AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
                                                                ui.Work.CompleteAdding()
                                                                t.Join(2000)
+                                                               Console.Out.Flush()
+                                                               ExitNow(Environment.ExitCode)
                                                            End Sub
         End If
         port = FreePort()
