@@ -134,6 +134,8 @@ Public Class ITunesTests
 
     <Fact>
     Public Sub TheScheduleIsKeptAndRebuildsAtItsDayAndTime()
+        ' The tick must see the same minute as the schedule.
+        If DateTime.Now.Second >= 57 Then Thread.Sleep(4000)
         Dim now As DateTime = DateTime.Now
         Dim today As String = StrDup(CInt(now.DayOfWeek), "0") & "1"
         Ask("setrefreshtime", "", (now.Hour + 1) Mod 24 & "^^^^^" & now.Minute)

@@ -109,6 +109,18 @@ Public Class WmpTests
     End Sub
 
     <Fact>
+    Public Sub TheScheduleRebuildsThisPlayersLibrary()
+        ' The tick must see the same minute as the schedule.
+        If DateTime.Now.Second >= 57 Then Thread.Sleep(4000)
+        Dim now As DateTime = DateTime.Now
+        File.AppendAllLines(LibraryFile, {Track("Zeta", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+        Ask("setrefreshtime", StrDup(CInt(now.DayOfWeek), "0") & "1", now.Hour & "^^^^^" & now.Minute)
+        HSPI.musicTimerFired(Nothing)
+        Ask("setrefreshtime", "", "")
+        Assert.Contains("&listing5=zappa", Ask("viewlibrary", "artists", "all"))
+    End Sub
+
+    <Fact>
     Public Sub SetPlayerSwitchesWhoAnswers()
         Assert.Equal("&sendstatus=success&player=wmplayer", Ask("getplayer"))
         Ask("setplayer", "itunes")
