@@ -124,7 +124,7 @@ Public Class ITunesTests
     <Fact>
     Public Sub TheCacheComesBackAtTheNextStartAndUpdatesAddNewTracks()
         Assert.Contains("artistlist_all||||||||||", File.ReadAllText(CacheFile))
-        File.AppendAllLines(LibraryFile, {Track("Zeta", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+        AppendZappa()
         HSPI.start()
         Assert.Equal("&libraryloading=false&hasmusic=true&hasmusicvideos=true&hasmovies=false&hastv=false&sendstatus=success", Ask("getlibrarytypes"))
         Assert.DoesNotContain("zappa", Ask("viewlibrary", "artists", "all"))
@@ -140,7 +140,7 @@ Public Class ITunesTests
         Dim today As String = StrDup(CInt(now.DayOfWeek), "0") & "1"
         Ask("setrefreshtime", "", (now.Hour + 1) Mod 24 & "^^^^^" & now.Minute)
         Assert.Equal("&refreshdays=&refreshtime=" & (now.Hour + 1) Mod 24 & "^^^^^" & now.Minute & "&sendstatus=success", Ask("getrefreshtime"))
-        File.AppendAllLines(LibraryFile, {Track("Zeta", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+        AppendZappa()
         HSPI.musicTimerFired(Nothing)
         Assert.DoesNotContain("zappa", Ask("viewlibrary", "artists", "all"))
         Ask("setrefreshtime", StrDup(CInt(now.DayOfWeek), "0") & "0", now.Hour & "^^^^^" & now.Minute)

@@ -75,7 +75,7 @@ Public Class MainWindowTests
                         box.mip.Text = "192.0.2.77"
                         ServerThread.Press(box.okbut)
                         warned = ServerThread.Opened("manualipwarn") IsNot Nothing
-                        ServerThread.Press(ServerThread.Opened("manualipwarn").Controls.Cast(Of Control).First(Function(c) c.Name = "okbut"))
+                        ServerThread.Press("manualipwarn", "okbut")
                         box.mip.Text = "127.0.0.1"
                         ServerThread.Press(box.okbut)
                     End Sub)

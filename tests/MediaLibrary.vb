@@ -37,6 +37,11 @@ Public Module MediaLibrary
         Assert.Equal("&sendstatus=success", Ask("refreshlibrary"))
     End Sub
 
+    ''' <summary>Adds a track by an artist the library did not have to the end of the file.</summary>
+    Public Sub AppendZappa()
+        File.AppendAllLines(LibraryFile, {Track("Zeta", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+    End Sub
+
     ''' <summary>The id the Windows Media Player stand-in gives the n-th track of the file.</summary>
     Public Function WmpId(ByVal n As Integer) As String
         Return "{" & n.ToString("D8") & "-0000-0000-0000-000000000000}"

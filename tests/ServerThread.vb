@@ -106,6 +106,11 @@ Public Class ServerThread
         events.RemoveHandler(key, events(key))
     End Sub
 
+    ''' <summary>Clicks the named control of the form last opened under that name.</summary>
+    Public Shared Sub Press(ByVal form As String, ByVal control As String)
+        Press(Opened(form).Controls.Find(control, True)(0))
+    End Sub
+
     Public Shared Function FreePort() As Integer
         Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
         l.Start()

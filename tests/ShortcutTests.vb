@@ -23,24 +23,19 @@ Public Class ShortcutTests
         server.Stop()
     End Sub
 
-    ''' <summary>Clicks the named control of the form last opened under that name.</summary>
-    Private Sub Press(ByVal form As String, ByVal control As String)
-        ServerThread.Press(ServerThread.Opened(form).Controls.Find(control, True)(0))
-    End Sub
-
     <Fact>
     Public Sub DesktopShortcutsOpenTheAddressInABrowserOrFullScreen()
         server.OnUi(Sub()
                         ServerThread.Press(main.scutbut)
-                        Press("shortcutsave1", "pl1")
-                        Press("shortcutsave1", "okbut")
+                        ServerThread.Press("shortcutsave1", "pl1")
+                        ServerThread.Press("shortcutsave1", "okbut")
                     End Sub)
         Assert.Contains("Arguments=http://127.0.0.1:" & server.port & "/", File.ReadAllLines(desktopLink))
         Dim warned As Boolean = False
         server.OnUi(Sub()
                         ServerThread.Press(main.scutbut)
-                        Press("shortcutsave1", "pl2")
-                        Press("shortcutsave1", "okbut")
+                        ServerThread.Press("shortcutsave1", "pl2")
+                        ServerThread.Press("shortcutsave1", "okbut")
                         warned = ServerThread.Opened("fullscreenwarn") IsNot Nothing
                     End Sub)
         Assert.Contains("Arguments=-k http://127.0.0.1:" & server.port & "/", File.ReadAllLines(desktopLink))
@@ -62,20 +57,20 @@ Public Class ShortcutTests
         Dim second As Boolean = False
         server.OnUi(Sub()
                         ServerThread.Press(main.startupbut)
-                        Press("serverstartask", "okbut")
+                        ServerThread.Press("serverstartask", "okbut")
                     End Sub)
         Assert.Contains("Path=" & Application.StartupPath & "\Maestro Media Server.exe", File.ReadAllLines(startupLink))
         server.OnUi(Sub()
                         ServerThread.Press(main.startupbut)
                         second = ServerThread.Opened("serverstartask2") IsNot Nothing
-                        Press("serverstartask2", "okbut")
+                        ServerThread.Press("serverstartask2", "okbut")
                     End Sub)
         Assert.True(second)
         Assert.False(File.Exists(startupLink))
         File.WriteAllText(startupLink, "")
         server.OnUi(Sub()
                         Maestro_Media_Server.My.MyProject.Forms.serverstartask.Show()
-                        Press("serverstartask", "cancelbut")
+                        ServerThread.Press("serverstartask", "cancelbut")
                     End Sub)
         Assert.False(File.Exists(startupLink))
     End Sub
@@ -86,8 +81,8 @@ Public Class ShortcutTests
         settings.browsertype = "browser"
         server.OnUi(Sub()
                         Maestro_Media_Server.My.MyProject.Forms.shortcutupdate.Show()
-                        Press("shortcutupdate", "okbut")
-                        Press("shortcutupdate2", "okbut")
+                        ServerThread.Press("shortcutupdate", "okbut")
+                        ServerThread.Press("shortcutupdate2", "okbut")
                     End Sub)
         Assert.Contains("Arguments=http://127.0.0.1:" & server.port & "/", File.ReadAllLines(desktopLink))
         Assert.False(main.checkingip)
@@ -102,15 +97,15 @@ Public Class ShortcutTests
                         GetType(MMS).GetField("upd", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(main, New UPDATER(True))
                         Maestro_Media_Server.My.MyProject.Forms.wizard1.Show()
                         ServerThread.Opened("wizard1").Controls.Find("entertext", True)(0).Text = "Den"
-                        Press("wizard1", "okbut")
+                        ServerThread.Press("wizard1", "okbut")
                         ServerThread.Opened("wizard2").Controls.Find("entertext", True)(0).Text = CStr(port)
-                        Press("wizard2", "okbut")
-                        Press("wizard3", "pl1")
-                        Press("wizard3", "okbut")
-                        Press("wizard4", "pl1")
-                        Press("wizard4", "okbut")
-                        Press("wizard6", "okbut")
-                        Press("wizard7", "okbut")
+                        ServerThread.Press("wizard2", "okbut")
+                        ServerThread.Press("wizard3", "pl1")
+                        ServerThread.Press("wizard3", "okbut")
+                        ServerThread.Press("wizard4", "pl1")
+                        ServerThread.Press("wizard4", "okbut")
+                        ServerThread.Press("wizard6", "okbut")
+                        ServerThread.Press("wizard7", "okbut")
                     End Sub)
         Assert.True(main.Visible)
         Assert.Equal("Den", settings.servername)
@@ -134,17 +129,17 @@ Public Class ShortcutTests
         server.OnUi(Sub()
                         ' Full screen on a host with one address: the wizard's own warning, then on.
                         Maestro_Media_Server.My.MyProject.Forms.wizard4.Show()
-                        Press("wizard4", "pl2")
-                        Press("wizard4", "okbut")
+                        ServerThread.Press("wizard4", "pl2")
+                        ServerThread.Press("wizard4", "okbut")
                         seen.Add(ServerThread.Opened("wizard4_2").Name)
-                        Press("wizard4_2", "okbut")
+                        ServerThread.Press("wizard4_2", "okbut")
                         seen.Add(ServerThread.Opened("wizard6").Name)
-                        Press("wizard6", "cancelbut")
+                        ServerThread.Press("wizard6", "cancelbut")
                         ' Skip.
                         Maestro_Media_Server.My.MyProject.Forms.wizard4.Show()
-                        Press("wizard4", "cancelbut")
+                        ServerThread.Press("wizard4", "cancelbut")
                         seen.Add(ServerThread.Opened("wizard6").Name)
-                        Press("wizard6", "cancelbut")
+                        ServerThread.Press("wizard6", "cancelbut")
                         seen.Add(ServerThread.Opened("wizard7").Name)
                         ' A chosen address (a host with several).
                         For Each kind As String In {"browser", "fullscreen"}
@@ -155,8 +150,8 @@ Public Class ShortcutTests
                             pick.ipadds.SelectedIndex = 0
                             ServerThread.Press(pick.okbut)
                             seen.Add(If(ServerThread.Opened("wizard4_2"), ServerThread.Opened("wizard6")).Name)
-                            If kind = "fullscreen" Then Press("wizard4_2", "okbut")
-                            Press("wizard6", "cancelbut")
+                            If kind = "fullscreen" Then ServerThread.Press("wizard4_2", "okbut")
+                            ServerThread.Press("wizard6", "cancelbut")
                         Next
                     End Sub)
         Assert.Equal({"wizard4_2", "wizard6", "wizard6", "wizard7", "wizard6", "wizard4_2"}, seen.ToArray())

@@ -97,7 +97,7 @@ Public Class WmpTests
 
     <Fact>
     Public Sub TheCacheComesBackAndUpdatesAddNewTracks()
-        File.AppendAllLines(LibraryFile, {Track("Zeta", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+        AppendZappa()
         HSPI.start()
         Assert.Equal("&libraryloading=false&hasmusic=true&hasmusicvideos=false&hasmovies=true&hastv=false&sendstatus=success", Ask("getlibrarytypes"))
         Assert.DoesNotContain("zappa", Ask("viewlibrary", "artists", "all"))
@@ -113,7 +113,7 @@ Public Class WmpTests
         ' The tick must see the same minute as the schedule.
         If DateTime.Now.Second >= 57 Then Thread.Sleep(4000)
         Dim now As DateTime = DateTime.Now
-        File.AppendAllLines(LibraryFile, {Track("Zeta", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+        AppendZappa()
         Ask("setrefreshtime", StrDup(CInt(now.DayOfWeek), "0") & "1", now.Hour & "^^^^^" & now.Minute)
         HSPI.musicTimerFired(Nothing)
         Ask("setrefreshtime", "", "")

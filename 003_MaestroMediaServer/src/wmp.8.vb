@@ -14,7 +14,6 @@ Partial Module wmp
             On Error Resume Next
             Dim msg As String = ""
             Dim song As WMPLib.IWMPMedia
-            Dim result As Object
 
             ' While the library loads, return early without editing or saving anything.
             If loading = True Then

@@ -175,6 +175,9 @@ namespace WMPLib
 
 		internal Playlist(string name, IEnumerable<IWMPMedia> items) { this.name = name; Items = items.ToList(); }
 
+		/// <summary>The player's current playlist before one is set.</summary>
+		internal static Playlist Empty() { return new Playlist("", new IWMPMedia[0]); }
+
 		public int count { get { return Items.Count; } }
 		public string name { get; set; }
 		public IWMPMedia this[int lIndex] { get { return Items[lIndex]; } }
@@ -239,7 +242,7 @@ namespace WMPLib
 
 		public void play()
 		{
-			if (Player.Current == null && Player.List != null && Player.List.count > 0) Player.Current = Player.List[0];
+			if (Player.Current == null && Player.List.count > 0) Player.Current = Player.List[0];
 			if (Player.Current != null) Player.State = WMPPlayState.wmppsPlaying;
 		}
 
@@ -259,7 +262,7 @@ namespace WMPLib
 		private void Step(int by)
 		{
 			Playlist l = Player.List;
-			if (l == null || l.count == 0) return;
+			if (l.count == 0) return;
 			int at = Player.Current == null ? -1 : l.Items.IndexOf(Player.Current);
 			playItem(l[((at + by) % l.count + l.count) % l.count]);
 		}
@@ -278,7 +281,7 @@ namespace WMPLib
 		public static readonly List<Playlist> Playlists = new List<Playlist>();
 		public static readonly Dictionary<string, bool> Modes = new Dictionary<string, bool>();
 		// The player always has a current playlist, empty until one is set.
-		public static Playlist List = new Playlist("", new IWMPMedia[0]);
+		public static Playlist List = Playlist.Empty();
 		public static IWMPMedia Current;
 		public static WMPPlayState State = WMPPlayState.wmppsStopped;
 		public static double Position;
@@ -306,13 +309,13 @@ namespace WMPLib
 			set
 			{
 				Playlist p = (Playlist)value;
-				Player.List = p == null ? new Playlist("", new IWMPMedia[0]) : !p.Items.Any(m => ((Media)m).List != null) ? p : new Playlist(value.name, ((Playlist)value).Items.SelectMany(m => ((Media)m).List != null ? ((Media)m).List.Items : new List<IWMPMedia> { m }));
+				Player.List = p == null ? Playlist.Empty() : !p.Items.Any(m => ((Media)m).List != null) ? p : new Playlist(value.name, ((Playlist)value).Items.SelectMany(m => ((Media)m).List != null ? ((Media)m).List.Items : new List<IWMPMedia> { m }));
 				Player.Current = Player.List.count > 0 ? Player.List[0] : null;
 				Player.State = WMPPlayState.wmppsStopped;
 				Player.Position = 0;
 			}
 		}
 
-		public void close() { new Controls().stop(); Player.Current = null; Player.List = new Playlist("", new IWMPMedia[0]); }
+		public void close() { new Controls().stop(); Player.Current = null; Player.List = Playlist.Empty(); }
 	}
 }
