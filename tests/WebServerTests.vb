@@ -22,6 +22,8 @@ Public Class WebServerTests
     <Fact>
     Public Sub TheDeviceIsChosenByCookie()
         Dim jar As New CookieContainer()
+        ' The program's folder holds a dot (bin/Debug/net4.8), as a user's may.
+        Assert.Contains(".", Application.StartupPath)
         Assert.Contains("Choose Your Device", ServerThread.Ask(Url("/"), cookies:=jar))
         Assert.Contains("flash 7", ServerThread.Ask(Url("/config?show=mini&flash=7"), cookies:=jar))
         Assert.Equal("mini", jar.GetCookies(New Uri(Url("/")))("MMS_SELECTION_DEVICE").Value)
@@ -76,6 +78,18 @@ Public Class WebServerTests
         Assert.Contains("_port=9001&server1_name=Loft&server1_visible=false", list)
         Assert.Equal("&sendstatus=success", ServerThread.Ask(Url("/poll?command=removeserver&ip=127.0.0.2&port=9001")))
         Assert.DoesNotContain("Loft", ServerThread.Ask(Url("/poll?command=getservers")))
+    End Sub
+
+    <Fact>
+    Public Sub AServerNeedsAnIpAndAPort()
+        Maestro_Media_Server.My.MySettings.Default.servers = New ArrayList
+        Maestro_Media_Server.My.MySettings.Default.hservs = New Hashtable
+        Assert.Equal("&sendstatus=failure", ServerThread.Ask(Url("/poll?command=addserver&name=Nowhere&port=8646")))
+        ServerThread.Ask(Url("/poll?command=addserver&name=Den&ip=127.0.0.6&port=9100"))
+        Assert.Equal("&sendstatus=failure", ServerThread.Ask(Url("/poll?command=removeserver&ip=127.0.0.6")))
+        Dim list As String = ServerThread.Ask(Url("/poll?command=getservers"))
+        Assert.DoesNotContain("Nowhere", list)
+        Assert.Contains("Den", list)
     End Sub
 
     <Fact>

@@ -987,7 +987,7 @@ Public Class HSPI
         On Error Resume Next
         Dim retval As String = ""
         'Return SUCCESS Or FAILURE As A String
-        If ip.Length > 0 And prt.Length > 0 Then
+        If Len(ip) > 0 And Len(prt) > 0 Then
             ' An empty name is stored as " " so that every entry keeps three colon-separated
             ' parts.
             If nm = "" Then : nm = " " : End If
@@ -1069,7 +1069,7 @@ Public Class HSPI
         Dim pt As String = ""
         Dim spt As String = ""  'String To Remove
 
-        If ip.Length > 0 And prt.Length > 0 Then
+        If Len(ip) > 0 And Len(prt) > 0 Then
             For Each itm As String In My.Settings.servers()
                 pt = itm
                 If pt.StartsWith(ip & ":" & prt) Then

@@ -504,7 +504,7 @@ jump:
             Dim fld As String = HSPI.hs.getAppPath() & "\html\" & fl
             Dim fd As String = ""
             If fld.EndsWith("/") Then fld = fld & "index.html"
-            If fld.Contains(".") = False And fld.EndsWith("/") = False Then fld = fld & "/index.html"
+            If fld.Substring(HSPI.hs.getAppPath().Length).Contains(".") = False And fld.EndsWith("/") = False Then fld = fld & "/index.html"
 
             If isInsideHtmlRoot(fld) AndAlso System.IO.File.Exists(fld) = True Then
                 If fld.EndsWith(".html") Then
