@@ -133,6 +133,15 @@ Public Class ITunesTests
     End Sub
 
     <Fact>
+    Public Sub WithoutACacheOrAfterAPlayerChangeTheNextAccessRebuilds()
+        File.Delete(CacheFile)
+        HSPI.start()
+        Assert.Contains("&listing2=abba", Ask("viewlibrary", "artists", "all"))
+        Ask("setplayer", "wmplayer")
+        Assert.Contains("&listing1_id=" & misc.encode(WmpId(4)), Ask("lookupsongs", "album", "Beatles", "Help"))
+    End Sub
+
+    <Fact>
     Public Sub TheScheduleIsKeptAndRebuildsAtItsDayAndTime()
         ' The tick must see the same minute as the schedule.
         If DateTime.Now.Second >= 57 Then Thread.Sleep(4000)

@@ -264,6 +264,8 @@ Public Class HSPI
 
         Try
             If val1 <> "" Then
+                ' A raised initial_reload rebuilds the library once, before the command is served.
+                If initial_reload = True And val1 <> "refreshlibrary" And val1 <> "setplayer" Then refreshLibrary()
                 If val1 = "detectstatus" Then
                     retval = mlibrary.isRunning
                 ElseIf val1 = "isregistered" Then
@@ -401,6 +403,7 @@ Public Class HSPI
         On Error Resume Next
         Dim retval As String = ""
         MMS.showLoadingWarning()
+        initial_reload = False
         mlibrary.loadLibrary()
         MMS.stopLoadingWarning()
         retval = "&sendstatus=success"
@@ -413,6 +416,7 @@ Public Class HSPI
     Public Shared Function refreshLibraryWithoutWarning() As String
         On Error Resume Next
         Dim retval As String = ""
+        initial_reload = False
         mlibrary.loadLibrary()
         retval = "&sendstatus=success"
         Return retval
