@@ -43,6 +43,23 @@ Public Class ITunesTests
     End Sub
 
     <Fact>
+    Public Sub AMusicVideoAfterTheSameArtistsMusicIsAMusicVideo()
+        AppendZappa()
+        File.AppendAllLines(LibraryFile, {Track("Zeta Live", "Zappa", "Live", "Jazz", "1971", "1", "0", "300", "music video", "0", "", "")})
+        Ask("refreshlibrary")
+        Ask("setlibrary", "musicvideos")
+        Assert.Contains("&listing2=zappa&listing2_type=musicvideo", Ask("viewlibrary", "artists", "all"))
+        Ask("setlibrary", "music")
+    End Sub
+
+    <Fact>
+    Public Sub AMoviesAlbumCarriesItsOwnName()
+        File.AppendAllLines(LibraryFile, {Track("Metropolis", "Fritz Lang", "Metropolis", "Drama", "1927", "1", "0", "9000", "movie", "0", "", "")})
+        Ask("refreshlibrary")
+        Assert.Contains("&listing5=metropolis&listing5_artist=metropolis&", Ask("viewlibrary", "albumlist", "", "all", "", "false"))
+    End Sub
+
+    <Fact>
     Public Sub PlaylistsAreSavedListedChangedAndDeleted()
         ' A trial keeps four tracks of a saved playlist.
         Assert.Equal("&sendstatus=success", Ask("saveplaylist", "Mine", "1:2:3:4:5", "true"))
@@ -99,6 +116,7 @@ Public Class ITunesTests
         Assert.Contains("&songrating=2", Ask("gettrackinfo", "4"))
         Assert.Contains("&sendstatus=success", Ask("settrackinfo", "4", "genre", "Disco"))
         Assert.Contains("&songgenre=Disco", Ask("gettrackinfo", "4"))
+        Assert.EndsWith("&num=1&listing1=beatles&listing1_type=all", Ask("viewlibrary", "artistbygenre", "", "", "disco"))
         ' The rewritten cache still holds the whole library for the next start.
         Environment.SetEnvironmentVariable("MEDIA_LIBRARY", Path.Combine(Folder, "none.txt"))
         HSPI.start()
@@ -130,6 +148,7 @@ Public Class ITunesTests
         Assert.DoesNotContain("zappa", Ask("viewlibrary", "artists", "all"))
         Assert.Equal("&sendstatus=success", Ask("updatelibrary"))
         Assert.Contains("&listing4=zappa", Ask("viewlibrary", "artists", "all"))
+        Assert.Contains("&songname=Zeta&songartist=Zappa", Ask("gettrackinfo", "7"))
     End Sub
 
     <Fact>

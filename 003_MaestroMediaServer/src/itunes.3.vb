@@ -136,9 +136,10 @@ Partial Module itunes
                 setTrackType(trackcol.Item(loopy), tracky, tmp_tracktypes)
 
                 ttype = tmp_tracktypes(trackidd)
-                ' For movies the track name stands in as the artist, and albumartist is not read.
+                ' For movies the track name stands in as the artist and as the album artist.
                 If ttype = "movie" Then
                     artist = LCase(misc.cropName(tracky.Name))
+                    albumartist = artist
                 Else
                     artist = LCase(misc.cropName(tracky.Artist))
                     albumartist = LCase(misc.cropName(tracky.AlbumArtist))
@@ -155,11 +156,11 @@ Partial Module itunes
                     tmp_spot_bpm.Add(trackidd, trackcol.Item(loopy).BPM())
                 End If
 
-                ' This only skips repeats on consecutive tracks. Artists that reappear later are
-                ' still caught by the Contains checks below. lastartist is updated even when the
-                ' name fails the validity check.
-                If artist <> lastartist Then
-                    lastartist = artist
+                ' This only skips repeats of the same artist and kind on consecutive tracks.
+                ' Artists that reappear later are still caught by the Contains checks below.
+                ' lastartist is updated even when the name fails the validity check.
+                If artist & ":" & ttype <> lastartist Then
+                    lastartist = artist & ":" & ttype
                     'clean artist here
                     If misc.isValidLibraryName(artist) Then
                         ' main list 

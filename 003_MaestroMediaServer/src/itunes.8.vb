@@ -111,14 +111,14 @@ Partial Module itunes
                         Dim tmplst As List(Of String)
                         tmplst = genreartists(LCase(vl))
                         ' Each genre's artist list holds each artist only once.
-                        If Not tmplst.Contains(tmpTrack.Artist) Then
-                            tmplst.Add(tmpTrack.Artist)
+                        If Not tmplst.Contains(LCase(cropName(tmpTrack.Artist))) Then
+                            tmplst.Add(LCase(cropName(tmpTrack.Artist)))
                             genreartists(LCase(vl)) = tmplst
                         End If
                     Else
                         Dim toadd As New List(Of String)
                         toadd.Clear()
-                        toadd.Add(tmpTrack.Artist)
+                        toadd.Add(LCase(cropName(tmpTrack.Artist)))
                         genreartists(LCase(vl)) = toadd
                     End If
                     spot_gnr(tmpTrack.TrackDatabaseID.ToString) = LCase(vl)

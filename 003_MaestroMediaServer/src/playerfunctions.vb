@@ -43,9 +43,9 @@ Partial Public Class playerfunctions
 
                 trackid = a.Item(cnt).TrackDatabaseID.ToString
 
-                ' rtng is never changed in this method, so every id goes into trackdb with 0. Star
-                ' ratings are kept in spot_rtng.
-                trackdb.Add(trackid, rtng)
+                ' trackdb holds the track's library index, as the rebuild stores it. Star ratings
+                ' are kept in spot_rtng.
+                trackdb.Add(trackid, a.Item(cnt).Index)
                 ' setTrackType has to fill tracktypes for this id before the lookup on the next
                 ' line reads it.
                 setTrackType(a.Item(cnt), cur, tracktypes)
@@ -58,11 +58,10 @@ Partial Public Class playerfunctions
                     spot_yr.Add(trackid, a.Item(cnt).Year)
                     spot_bpm.Add(trackid, a.Item(cnt).BPM)
                 End If
-                ' Artist lists are only touched when the artist differs from the previous track's.
-                ' A run of tracks by one artist is handled once, using the type of the first track
-                ' in the run.
-                If artist <> tempAlbumArtist Then
-                    tempAlbumArtist = artist
+                ' Artist lists are only touched when the artist or the kind differs from the
+                ' previous track's. A run of tracks by one artist of one kind is handled once.
+                If artist & ":" & tmptracktype <> tempAlbumArtist Then
+                    tempAlbumArtist = artist & ":" & tmptracktype
                     If isValidLibraryName(artist) Then
                         If Not artistlist_all.Contains(artist) Then artistlist_all.Add(artist)
                         If Not artistLetterlist_all.Contains(artistLetter) Then artistLetterlist_all.Add(artistLetter)
