@@ -32,6 +32,8 @@ Public Module MediaLibrary
             Track("Clip", "Beatles", "Clips", "Rock", "1966", "1", "0", "240", "music video", "0", "", "")})
         Environment.SetEnvironmentVariable("MEDIA_LIBRARY", LibraryFile)
         File.Delete(CacheFile)
+        ' Behind the licence check: the state a passed check leaves.
+        HSPI.mmslicense = New DeployLX.Licensing.v3.SecureLicense()
         Maestro_Media_Server.My.MySettings.Default.player = player
         HSPI.start()
         Assert.Equal("&sendstatus=success", Ask("refreshlibrary"))

@@ -71,6 +71,7 @@ Public Class ServerThread
                  Maestro_Media_Server.My.MySettings.Default.ipaddy = CStr(port)
                  main = Maestro_Media_Server.My.MyProject.Forms.MMS
                  main.novalidation = Not licensed
+                 HSPI.mmslicense = If(licensed, New DeployLX.Licensing.v3.SecureLicense(), Nothing)
                  main.sPort.Text = CStr(port)
                  ws = New maestro_webserver
                  ws.ws_start()

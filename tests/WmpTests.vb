@@ -7,6 +7,8 @@ Public Class WmpTests
         Load("wmplayer")
     End Sub
 
+    Private Shared ReadOnly Bananas As String = Track("Bananas", "Woody Allen", "Help Movie", "Comedy", "1971", "1", "0", "5000", "movie", "0", "", "")
+
     Private Shared Function Ids(ByVal ParamArray n() As Integer) As String
         Return String.Join(":", n.Select(Function(i) WmpId(i)))
     End Function
@@ -16,7 +18,9 @@ Public Class WmpTests
         ' The first media of each kind is listed too; videos are listed under their names.
         Assert.Contains("&num=4&listing1=2pac&listing1_type=all&listing2=abba&listing2_type=all&listing3=beatles&listing3_type=all&listing4=clip", Ask("viewlibrary", "artists", "all"))
         Assert.EndsWith("&num=1&listing1=2pac&listing1_type=all", Ask("viewlibrary", "artists", "#"))
+        File.Delete(Path.Combine(MusicFolder, "_albumimages", "abbagold.jpg"))
         Assert.Contains("&num=1&listing1=Gold&listing1_image=%2fhomeface%2fmodules%2fmusic%2f_albumimages%2fabbagold.jpg", Ask("viewlibrary", "albums", "Abba", "", "", "true"))
+        Assert.True(File.Exists(Path.Combine(MusicFolder, "_albumimages", "abbagold.jpg")))
         Assert.Contains("&num=4&listing1=clips&listing1_artist=clip", Ask("viewlibrary", "albumlist", "", "all", "", "false"))
         Assert.Contains("&num=3&listing1=pop&listing2=rap&listing3=rock", Ask("viewlibrary", "genrelist"))
         Assert.Contains("&listing1_id=" & misc.encode(WmpId(6)) & "&listing1_type=musicvideo&listing2=Delta&listing2_id=" & misc.encode(WmpId(4)) & "&listing2_type=music", Ask("lookupsongs", "genre", "", "", "rock"))
@@ -31,17 +35,36 @@ Public Class WmpTests
     End Sub
 
     <Fact>
+    Public Sub LettersAreListedOnceAmongAllLetters()
+        ' The movie's title and album begin with letters music has already.
+        File.AppendAllLines(LibraryFile, {Bananas})
+        Ask("refreshlibrary")
+        Assert.EndsWith("&foundletters=a" & misc.encode("!@#$%b") & misc.encode("!@#$%2") & misc.encode("!@#$%c"), Ask("getlibraryinfo", "artist"))
+        Assert.EndsWith("&foundletters=g" & misc.encode("!@#$%h") & misc.encode("!@#$%m") & misc.encode("!@#$%c"), Ask("getlibraryinfo", "album"))
+    End Sub
+
+    <Fact>
+    Public Sub AMovieOpensByItsTitle()
+        File.AppendAllLines(LibraryFile, {Bananas})
+        Ask("refreshlibrary")
+        Assert.Contains("&num=1&listing1=#####SONG#####:Bananas&listing1_id=" & misc.encode(WmpId(7)), Ask("viewlibrary", "albums", "bananas", "", "", "false"))
+    End Sub
+
+    <Fact>
     Public Sub PlaylistsAreSavedListedAndDeleted()
         Assert.Equal("&sendstatus=success", Ask("saveplaylist", "Mine", Ids(1, 2, 3, 4, 5), "true"))
         Assert.Contains("&playlist1=Mine&num=1", Ask("getplaylists", "user"))
-        ' Without a licence object the track listing stops at its trial check.
-        Assert.StartsWith("&num=0", Ask("getplaylisttracks", "Mine"))
+        ' A trial keeps and lists four tracks.
+        Dim tracks As String = Ask("getplaylisttracks", "Mine")
+        Assert.Contains("&track4=Delta&track4_id=" & WmpId(4), tracks)
+        Assert.Contains("&num=4&", tracks)
         Ask("updateplaylist", "Mine", Ids(5, 4), "0")
         Assert.Contains("&list1=Mine&list1_image1=%2fhomeface%2fmodules%2fmusic%2f_albumimages%2fbeatleshelp.jpg", Ask("getplaylistimages", "Mine"))
         Ask("startplaylist", "Mine", "0")
         Assert.Contains("&currenttrack=Epsilon", Ask("getcurrenttrack"))
         Ask("deleteplaylist", "Mine")
         Assert.Contains("&num=0", Ask("getplaylists", "user"))
+        Assert.Contains("&currentplaylist=Mine&currentplaylistlength=2", Ask("getcurrentinfo"))
         ' A playlist of the same name can be saved again right after.
         Ask("saveplaylist", "Mine", Ids(2), "true")
         Assert.Contains("&playlist1=Mine&num=1", Ask("getplaylists", "user"))
@@ -50,9 +73,16 @@ Public Class WmpTests
 
     <Fact>
     Public Sub PlaybackIsDrivenAndReported()
+        For Each image As String In {"currimage.jpg", "nextimage.jpg", "previmage.jpg"}
+            File.Delete(Path.Combine(MusicFolder, "_images", image))
+        Next
         Ask("playtracks", Ids(1, 2, 4), WmpId(2))
         Dim info As String = Ask("getcurrentinfo")
         Assert.Contains("&song=Beta+Song&songid=" & misc.encode(WmpId(2)), info)
+        Assert.Contains("&songid=" & misc.encode(WmpId(2)) & "&volumenumber=", info)
+        For Each image As String In {"currimage.jpg", "nextimage.jpg", "previmage.jpg"}
+            Assert.True(File.Exists(Path.Combine(MusicFolder, "_images", image)), image)
+        Next
         Assert.Contains("&currentmode=playing", info)
         Ask("setvolume", "40")
         Ask("setplaymode", "next")
@@ -76,6 +106,16 @@ Public Class WmpTests
     End Sub
 
     <Fact>
+    Public Sub TheNextSongIsEncoded()
+        File.AppendAllLines(LibraryFile, {Track("Rock & Roll", "Zappa", "Hot", "Jazz", "1970", "1", "0", "100", "music", "0", "", "")})
+        ' The next song is worked out when the playing song changes.
+        Ask("playtracks", Ids(7), "")
+        Ask("getcurrentinfo")
+        Ask("playtracks", Ids(1, 7), "")
+        Assert.Contains("&nextsong=Rock+%26+Roll&nextartist=Zappa", Ask("getcurrentinfo"))
+    End Sub
+
+    <Fact>
     Public Sub TrackInfoIsReadChangedAndCached()
         Ask("setrating", WmpId(4), "2")
         Assert.Contains("&songname=Delta&songartist=Beatles&songalbum=Help", Ask("gettrackinfo", WmpId(4)))
@@ -89,8 +129,17 @@ Public Class WmpTests
     End Sub
 
     <Fact>
-    Public Sub SpotlightsPlayMatchingTracks()
+    Public Sub SpotlightsListAndPlayMatchingTracks()
+        ' Rated one star or more; a trial lists four.
+        Dim reply As String = Ask("runspotlight", "1:::::1:::::1", "false")
+        Assert.Contains("&num=5&listing1=Alpha+Song", reply)
+        Assert.Contains("&listing4=", reply)
+        Assert.DoesNotContain("&listing5=", reply)
+        ' Unrated, after the rebuild.
+        Assert.EndsWith("&num=1&listing1=Clip&listing1_id=" & misc.encode(WmpId(6)), Ask("runspotlight", "1:::::1:::::0", "false"))
         Ask("playtracks", Ids(1), "")
+        Ask("playspotlight", "1:::::1:::::0")
+        Assert.Contains("&currenttrack=Clip", Ask("getcurrenttrack"))
         Ask("playspotlight", "1:::::5:::::2:::::2pac")
         Assert.Contains("&currenttrack=Epsilon", Ask("getcurrenttrack"))
     End Sub

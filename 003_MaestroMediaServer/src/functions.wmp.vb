@@ -51,7 +51,7 @@ Partial Module wmp
         Public spot_yr As System.Collections.Hashtable
         Public spot_bpm As System.Collections.Hashtable
 
-        Private currentid As Integer = 0
+        Private currentid As String = "0"
 
         Private indexhash As System.Collections.Hashtable = New System.Collections.Hashtable
         Private indexrun As Boolean = False
@@ -335,7 +335,7 @@ Partial Module wmp
                     ' currentid changes only here, when new art is built. The songid sent near the
                     ' end therefore follows the images, while the earlier songid follows the
                     ' playing track.
-                    currentid = CInt(cur.getItemInfo("TrackingID"))
+                    currentid = cur.getItemInfo("TrackingID")
                     removePastImages()
 
                     Dim filepath As String
@@ -345,7 +345,7 @@ Partial Module wmp
                     ' Resized copies are written to fixed file names under the server's html
                     ' folder and overwritten on each song change. The reply carries the matching
                     ' web paths, not disk paths.
-                    imagepath = hs.getAppPath() & "\html\homeface\modules\music\_images\"
+                    imagepath = hs.getAppPath() & "/html/homeface/modules/music/_images/"
                     imageurlpath = "/homeface/modules/music/_images/"
                     filepath = getImagePath(getCurrentIndex())
 
@@ -440,7 +440,7 @@ Partial Module wmp
                 outurl &= "&centerscreenimage=" & encode(lastTuneCenterscreenPath)
                 outurl &= "&currentssimage=" & encode(lastTuneScreensaverPath)
 
-                outurl &= "&nextsong=" & nextTuneName
+                outurl &= "&nextsong=" & encode(nextTuneName)
                 outurl &= "&nextartist=" & encode(nextTuneArtist)
                 outurl &= "&nextimage=" & encode(nextTunePath)
                 outurl &= "&nextlargeimage=" & encode(nextTuneSsaverPath)
@@ -500,10 +500,10 @@ Partial Module wmp
             Dim forgetname As String = ""
             Dim forgetlength As String = ""
             forgetname = itapp.currentPlaylist.name
-            ' Late binding on Tracks gives a fallback length. It is replaced by the playlist count
-            ' when the current name matches a stored playlist that has items, or when it is the
-            ' now-playing playlist.
-            forgetlength = CObj(itapp.currentPlaylist).Tracks.Count()
+            ' The current playlist's count gives a fallback length. It is replaced by the playlist
+            ' count when the current name matches a stored playlist that has items, or when it is
+            ' the now-playing playlist.
+            forgetlength = itapp.currentPlaylist.count
 
             Dim tmplist As IWMPPlaylistArray
             tmplist = itapp.playlistCollection.getAll

@@ -436,7 +436,7 @@ Partial Module wmp
             Dim retfile As String = ""
             Dim webfile As String
             Dim img As String = filecode(LCase(unCropName(art) & unCropName(alb)))
-            Dim fn As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\" & img & ".jpg"
+            Dim fn As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/" & img & ".jpg"
             webfile = "/homeface/modules/music/_albumimages/" & img & ".jpg"
             ' An existing file is reused without checking the media library again.
             If File.Exists(fn) Then
@@ -540,7 +540,7 @@ Partial Module wmp
                 ' This gives the same cache file name as getAlbumImage for that artist and album,
                 ' so both functions share the cached image.
                 Dim img2 As String = filecode(LCase(unCropName(np_art) & unCropName(np_alb)))
-                filename = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\" & img2 & ".jpg"
+                filename = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/" & img2 & ".jpg"
                 webfile = "/homeface/modules/music/_albumimages/" & img2 & ".jpg"
                 If File.Exists(filename) Then
                     retfile = webfile
@@ -574,7 +574,7 @@ Partial Module wmp
             Dim rfilename As String = ""
             ' One fixed file is used for every track. Each call overwrites it with a fresh image
             ' and returns the same web path.
-            Dim filename As String = HSPI.hs.getAppPath & "\html\homeface\modules\music\_albumimages\" & "infoview.jpg"
+            Dim filename As String = HSPI.hs.getAppPath & "/html/homeface/modules/music/_albumimages/" & "infoview.jpg"
             Dim webfile As String = "/homeface/modules/music/_albumimages/" & "infoview.jpg"
 
             ix = 0

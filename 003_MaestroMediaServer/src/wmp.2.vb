@@ -137,7 +137,7 @@ Partial Module wmp
                 End Select
                 ' Ratings, genres, years and bpm are all keyed by TrackingID as text. Audio and
                 ' video share these tables, so an ID seen in both keeps its first entry.
-                tmp_spot_rtng.Add(coll.Item(ind).getItemInfo("TrackingID").ToString, tmp_mtdt_rtng)
+                tmp_spot_rtng.Add(coll.Item(ind).getItemInfo("TrackingID").ToString, tmp_mtdt_rtng.ToString)
 
                 'add genres to hashtable
                 tmp_spot_gnr.Add(coll.Item(ind).getItemInfo("TrackingID").ToString, coll.Item(ind).getItemInfo("Genre").ToLower)
@@ -256,7 +256,7 @@ Partial Module wmp
                     Case Else
                         tmp_mtdt_rtng = 0
                 End Select
-                tmp_spot_rtng.Add(coll.Item(ind).getItemInfo("TrackingID").ToString, tmp_mtdt_rtng)
+                tmp_spot_rtng.Add(coll.Item(ind).getItemInfo("TrackingID").ToString, tmp_mtdt_rtng.ToString)
 
                 'add genres to hashtable
                 tmp_spot_gnr.Add(coll.Item(ind).getItemInfo("TrackingID").ToString, coll.Item(ind).getItemInfo("Genre").ToLower)
@@ -282,7 +282,7 @@ Partial Module wmp
                         End If
                         If Not artistLettersMovies.Contains(ArtistL) Then
                             artistLettersMovies.Add(ArtistL)
-                            artistLettersAll.Add(ArtistL)
+                            If Not artistLettersAll.Contains(ArtistL) Then artistLettersAll.Add(ArtistL)
                         End If
                     End If
                 End If
@@ -317,7 +317,7 @@ Partial Module wmp
                     If misc.isValidLibraryName(Album) = True Then
                         If Not albumLettersMovies.Contains(AlbumL) Then
                             albumLettersMovies.Add(AlbumL)
-                            albumLettersAll.Add(AlbumL)
+                            If Not albumLettersAll.Contains(AlbumL) Then albumLettersAll.Add(AlbumL)
                         End If
                         If Not albumsMovies.Contains(Album) Then
                             albumsMovies.Add(Album)

@@ -91,7 +91,7 @@ Partial Module wmp
                     End If
 
                     'rating for playlists, nowplaying and shared tracks
-                    spot_rtng.Add(CStr(currentPlaylist.item(i).getItemInfo("TrackingID").ToString), interpolated_rating)
+                    spot_rtng.Add(CStr(currentPlaylist.item(i).getItemInfo("TrackingID").ToString), interpolated_rating.ToString)
 
                     'genre for playlists, nowplaying and shared tracks
                     spot_gnr.Add(CStr(currentPlaylist.item(i).getItemInfo("TrackingID").ToString), currentPlaylist.item(i).getItemInfo("Genre").ToLower)
@@ -249,7 +249,7 @@ Partial Module wmp
                     End If
 
                     'rating for playlists, nowplaying and shared tracks
-                    spot_rtng.Add(CStr(currentPlaylist.item(i).getItemInfo("TrackingID").ToString), interpolated_rating)
+                    spot_rtng.Add(CStr(currentPlaylist.item(i).getItemInfo("TrackingID").ToString), interpolated_rating.ToString)
 
                     'genre for playlists, nowplaying and shared tracks
                     spot_gnr.Add(CStr(currentPlaylist.item(i).getItemInfo("TrackingID").ToString), currentPlaylist.item(i).getItemInfo("Genre").ToLower)

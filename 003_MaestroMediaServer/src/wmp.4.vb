@@ -286,8 +286,8 @@ Partial Module wmp
             ' Movies are added only when the library type is all or movies. Each must be a movie
             ' whose name equals the artist after unCropName, ignoring case.
             If (librarytype = "all") Or (librarytype = "movies") Then
-                authtracks = itapp.mediaCollection.getByAuthor(misc.unCropName(artist))
-                If (authtracks.count < 1) Then authtracks = itapp.mediaCollection.getByAuthor(misc.addBackName(artist))
+                authtracks = itapp.mediaCollection.getByName(misc.unCropName(artist))
+                If (authtracks.count < 1) Then authtracks = itapp.mediaCollection.getByName(misc.addBackName(artist))
                 For x = 0 To authtracks.count - 1
                     If (isWantedType(authtracks.Item(x).getItemInfo("TrackingID"), "movie") = True) Then
                         tempalbum = authtracks.Item(x).name

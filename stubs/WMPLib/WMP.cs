@@ -64,7 +64,6 @@ namespace WMPLib
 		IWMPPlaylist getAll();
 		IWMPPlaylist getByName(string bstrName);
 		IWMPPlaylist getByGenre(string bstrGenre);
-		IWMPPlaylist getByAuthor(string bstrAuthor);
 		IWMPPlaylist getByAlbum(string bstrAlbum);
 		IWMPPlaylist getByAttribute(string bstrAttribute, string bstrValue);
 	}
@@ -212,7 +211,6 @@ namespace WMPLib
 
 		public IWMPPlaylist getByName(string bstrName) { return getByAttribute("Title", bstrName); }
 		public IWMPPlaylist getByGenre(string bstrGenre) { return getByAttribute("Genre", bstrGenre); }
-		public IWMPPlaylist getByAuthor(string bstrAuthor) { return getByAttribute("Author", bstrAuthor); }
 		public IWMPPlaylist getByAlbum(string bstrAlbum) { return getByAttribute("Album", bstrAlbum); }
 	}
 
