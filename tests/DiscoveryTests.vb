@@ -101,7 +101,25 @@ Public Class DiscoveryTests
                     End Sub)
         Assert.Equal(0, settings.servers.Count)
         Assert.Equal(1, settings.hservs("127.0.0.3:9001"))
+        ' Heard again, a removed server stays hidden.
+        broadcastlistener.servers.Clear()
+        broadcastlistener.processMessage("MMSSERVER:127.0.0.3:9001:Attic:MMSSERVER")
         Assert.Contains("&server1_ip=127.0.0.3&server1_port=9001&server1_name=Attic&server1_visible=false", CStr(HSPI.getServers()))
+    End Sub
+
+    <Fact>
+    Public Sub AShortMessageIsNoAnnouncement()
+        broadcastlistener.startlisten()
+        Try
+            Using c As New Sockets.UdpClient()
+                c.Send(System.Text.Encoding.ASCII.GetBytes("a:b:c:d"), 7, "127.0.0.1", 69)
+                c.Send(System.Text.Encoding.ASCII.GetBytes("MMSSERVER:127.0.0.7:9004:Shed:MMSSERVER"), 39, "127.0.0.1", 69)
+            End Using
+            WaitFor(Function() broadcastlistener.servers.Count > 0, 8)
+            Assert.Equal({"127.0.0.7:9004:Shed"}, broadcastlistener.servers.ToArray())
+        Finally
+            broadcastlistener.stoplisten()
+        End Try
     End Sub
 
     <Fact>

@@ -89,6 +89,8 @@ Public Class MainWindowTests
         settings.ipaddress = "192.0.2.77"
         Dim offered As Boolean = False
         server.OnUi(Sub()
+                        ' An announcement goes out in between, as it does every five seconds.
+                        broadcast.brdcast(Nothing, EventArgs.Empty)
                         GetType(MMS).GetMethod("checkIPAddress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, {Nothing, EventArgs.Empty})
                         offered = ServerThread.Opened("shortcutupdate") IsNot Nothing
                     End Sub)

@@ -112,7 +112,7 @@ Public Class ShortcutTests
         Assert.Equal(CStr(port), settings.ipaddy)
         Assert.Equal("browser", settings.browsertype)
         Assert.Equal("here", ServerThread.Ask("http://127.0.0.1:" & port & "/ping"))
-        Assert.True(File.Exists(desktopLink))
+        Assert.Contains("Arguments=http://127.0.0.1:" & port & "/", File.ReadAllLines(desktopLink))
         Assert.True(File.Exists(startupLink))
         Assert.True(main.rtimer2.Enabled)
         Assert.Equal(50000, main.rtimer.Interval)

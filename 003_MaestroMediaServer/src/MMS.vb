@@ -397,8 +397,10 @@ Partial Public Class MMS
 
     Public Sub wizardSave_Shortcut1(ByVal typ As String)
         My.Settings.browsertype = typ
-        ' With more than one host address, wizard5 lets the user pick. Otherwise the single
-        ' address is saved before the shortcut is built, because the shortcut reads getIP.
+        ' The chosen port is saved before the shortcut is built, because the shortcut reads
+        ' ipaddy. With more than one host address, wizard5 lets the user pick. Otherwise the
+        ' single address is saved before the shortcut is built, because the shortcut reads getIP.
+        My.Settings.ipaddy = sPort.Text
         If System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName).Length > 1 Then
             wizard5.Show()
         Else

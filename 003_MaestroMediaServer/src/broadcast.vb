@@ -30,9 +30,14 @@ Public Class broadcast
         Try
 
             Dim data As String
+            ' getIP writes the address it chooses into ipaddress; the saved one is put back, so
+            ' that the address check (checkIPAddress) still sees a change.
+            Dim saved As String = My.Settings.ipaddress
+            Dim ip As IPAddress = MMS.getIP()
+            MMS.setIP(saved)
             ' Colon-separated, for example MMSSERVER:<address>:5000:Den:MMSSERVER when ipaddy is
             ' 5000; a colon in the name adds a field.
-            data = "MMSSERVER:" + MMS.getIP().ToString() + ":" + My.Settings.ipaddy + ":" + My.Settings.servername + ":MMSSERVER"
+            data = "MMSSERVER:" + ip.ToString() + ":" + My.Settings.ipaddy + ":" + My.Settings.servername + ":MMSSERVER"
             Dim len As Integer = 0
 
             Dim send As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(data)
@@ -42,7 +47,7 @@ Public Class broadcast
                 s = New UdpClient
 
                 ' Sent to the port broadcastlistener listens on.
-                s.Connect(New IPEndPoint(MMS.getIP(), 69))
+                s.Connect(New IPEndPoint(ip, 69))
                 len = s.Send(send, send.Length)
 
 

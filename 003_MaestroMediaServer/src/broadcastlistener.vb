@@ -53,7 +53,7 @@ Public Class broadcastlistener
             Dim washa As Integer = 0
 
             If My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = 1 Then washa = 1
-            My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = 0
+            My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = washa
         End If
     End Sub
     Shared Function parseServer(ByVal msg As String) As String
@@ -71,7 +71,7 @@ Public Class broadcastlistener
     Shared Sub client_AfterReceive(ByVal sender As Object, ByVal e As System.EventArgs) Handles client.AfterReceive
         On Error Resume Next
         ' Only messages starting with "mmsserver", in any letter case, are passed on.
-        If client.Message.Substring(0, 9).ToLower = "mmsserver" Then processMessage(client.Message)
+        If Left(client.Message, 9).ToLower = "mmsserver" Then processMessage(client.Message)
     End Sub
 
     Shared Sub stoplisten()
