@@ -17,6 +17,7 @@ Public Class DiscoveryTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         server.OnUi(Sub() broadcast.stopcast())
+        broadcastlistener.servers.Clear()
         server.Stop()
     End Sub
 
