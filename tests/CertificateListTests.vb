@@ -21,6 +21,8 @@ Public Class CertificateListTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
+        IO.File.Delete(file)
+        IO.File.Delete(file & ".key")
     End Sub
 
     Private Function Names() As String()
@@ -35,9 +37,15 @@ Public Class CertificateListTests
         store.Close()
         list.StoreLocation = StoreLocationConstants.locationCurrentUser
         list.StoreName = "MMS-Test"
-        Assert.Contains("Example-Server", Names())
-        list.StoreName = "MMS-Empty"
-        Assert.Empty(Names())
+        Try
+            Assert.Contains("Example-Server", Names())
+            list.StoreName = "MMS-Empty"
+            Assert.Empty(Names())
+        Finally
+            store.Open(OpenFlags.ReadWrite)
+            store.Remove(made)
+            store.Close()
+        End Try
     End Sub
 
     <Fact>

@@ -21,6 +21,8 @@ Public Class ShortcutTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         server.Stop()
+        File.Delete(startupLink)
+        File.Delete(desktopLink)
     End Sub
 
     <Fact>
@@ -92,6 +94,8 @@ Public Class ShortcutTests
     Public Sub TheFirstRunWalksThroughTheWizardAndSavesTheChoices()
         Load("itunes")
         Dim port As Integer = ServerThread.FreePort()
+        ' The update notice asks this machine, where nothing answers.
+        settings.updateaddress = "http://127.0.0.1:" & ServerThread.FreePort() & "/mms.txt"
         server.OnUi(Sub()
                         ServerThread.AlreadyLoaded(main)
                         GetType(MMS).GetField("upd", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(main, New UPDATER(True))

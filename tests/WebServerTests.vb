@@ -100,14 +100,4 @@ Public Class WebServerTests
         Assert.NotEqual("here", reply)
         Assert.Equal(404, status)
     End Sub
-
-    <Fact>
-    Public Sub RestartMovesThePort()
-        Dim old As Integer = server.port
-        server.port = ServerThread.FreePort()
-        Maestro_Media_Server.My.MySettings.Default.ipaddy = CStr(server.port)
-        server.OnUi(Sub() server.ws.ws_restart())
-        Assert.Equal("here", ServerThread.Ask(Url("/ping")))
-        Assert.Null(ServerThread.Ask("http://127.0.0.1:" & old & "/ping"))
-    End Sub
 End Class

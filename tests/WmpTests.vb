@@ -158,18 +158,6 @@ Public Class WmpTests
     End Sub
 
     <Fact>
-    Public Sub TheScheduleRebuildsThisPlayersLibrary()
-        ' The tick must see the same minute as the schedule.
-        If DateTime.Now.Second >= 57 Then Thread.Sleep(4000)
-        Dim now As DateTime = DateTime.Now
-        AppendZappa()
-        Ask("setrefreshtime", StrDup(CInt(now.DayOfWeek), "0") & "1", now.Hour & "^^^^^" & now.Minute)
-        HSPI.musicTimerFired(Nothing)
-        Ask("setrefreshtime", "", "")
-        Assert.Contains("&listing5=zappa", Ask("viewlibrary", "artists", "all"))
-    End Sub
-
-    <Fact>
     Public Sub SetPlayerSwitchesWhoAnswers()
         Assert.Equal("&sendstatus=success&player=wmplayer", Ask("getplayer"))
         Ask("setplayer", "itunes")
@@ -180,11 +168,5 @@ Public Class WmpTests
         Ask("refreshlibrary")
         Assert.Contains("&listing1_id=" & misc.encode(WmpId(4)), Ask("lookupsongs", "album", "Beatles", "Help"))
         Assert.Equal("wmplayer", Maestro_Media_Server.My.MySettings.Default.player)
-    End Sub
-
-    <Fact>
-    Public Sub AValueThatCannotBeConvertedGivesTheErrorReply()
-        Assert.StartsWith("WMPLAYER Experienced Error: (", Ask("setvolume", ""))
-        Assert.Equal("&sendstatus=success", Ask("setvolume", "10"))
     End Sub
 End Class

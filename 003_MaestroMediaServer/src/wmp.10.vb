@@ -1,5 +1,3 @@
-Imports WMPLib
-
 Partial Module wmp
 #Region "wmp player shared functions"
     Partial Public Class playerfunctions
@@ -14,9 +12,9 @@ Partial Module wmp
         ''' <summary>
         ''' The media with this TrackingID, or Nothing when the collection has none.
         ''' </summary>
-        Private Function getSongById(ByVal id As String) As IWMPMedia
+        Private Function getSongById(ByVal id As String) As WMPLib.IWMPMedia
             Try
-                Dim found As IWMPPlaylist = itapp.mediaCollection.getByAttribute("TrackingID", id)
+                Dim found As WMPLib.IWMPPlaylist = itapp.mediaCollection.getByAttribute("TrackingID", id)
                 If found.count > 0 Then Return found.Item(0)
             Catch
             End Try
@@ -26,7 +24,7 @@ Partial Module wmp
         ''' <summary>
         ''' The artist the lists are built from; Author stands in where Artist is empty.
         ''' </summary>
-        Private Function getArtist(ByVal media As IWMPMedia) As String
+        Private Function getArtist(ByVal media As WMPLib.IWMPMedia) As String
             Try
                 Dim artist As String = media.getItemInfo("Artist")
                 If artist = "" Then artist = media.getItemInfo("Author")
@@ -40,8 +38,8 @@ Partial Module wmp
         ''' The user playlist with this name, made new when there is none, so it also works right
         ''' after removePlaylist of the same name.
         ''' </summary>
-        Private Function getPlaylist(ByVal nm As String) As IWMPPlaylist
-            Dim found As IWMPPlaylistArray = itapp.playlistCollection.getByName(nm)
+        Private Function getPlaylist(ByVal nm As String) As WMPLib.IWMPPlaylist
+            Dim found As WMPLib.IWMPPlaylistArray = itapp.playlistCollection.getByName(nm)
             If found.count > 0 Then Return found.Item(0)
             Return itapp.playlistCollection.newPlaylist(nm)
         End Function
@@ -50,13 +48,13 @@ Partial Module wmp
         ''' Removes every user playlist with this name; a name with none removes nothing.
         ''' </summary>
         Private Sub removePlaylist(ByVal nm As String)
-            Dim found As IWMPPlaylistArray = itapp.playlistCollection.getByName(nm)
+            Dim found As WMPLib.IWMPPlaylistArray = itapp.playlistCollection.getByName(nm)
             For i As Integer = found.count - 1 To 0 Step -1
                 itapp.playlistCollection.remove(found.Item(i))
             Next
         End Sub
 
-        Private Function getCurrentMedia() As IWMPMedia
+        Private Function getCurrentMedia() As WMPLib.IWMPMedia
             Return itapp.currentMedia
         End Function
 
@@ -98,7 +96,7 @@ Partial Module wmp
         ''' Windows Media Player keeps album art beside the media: Folder.jpg or AlbumArtSmall.jpg,
         ''' else the first jpg of that folder. "" when there is none.
         ''' </summary>
-        Private Function getImagePathFromMedia(ByVal media As IWMPMedia) As String
+        Private Function getImagePathFromMedia(ByVal media As WMPLib.IWMPMedia) As String
             Try
                 Dim folder As String = IO.Path.GetDirectoryName(media.getItemInfo("sourceURL"))
                 For Each nm As String In New String() {"Folder.jpg", "AlbumArtSmall.jpg"}
@@ -129,7 +127,7 @@ Partial Module wmp
         ''' "musicvideo", "movie" or "tv" by its secondary media class, else "other". The first
         ''' kind recorded for an ID is kept.
         ''' </summary>
-        Private Sub setTrackType(ByVal media As IWMPMedia, ByRef ttdb As Collections.Hashtable)
+        Private Sub setTrackType(ByVal media As WMPLib.IWMPMedia, ByRef ttdb As Collections.Hashtable)
             Try
                 Dim type As String = "other"
                 If media.getItemInfo("MediaType") = "audio" Then
@@ -150,18 +148,10 @@ Partial Module wmp
         End Sub
 
         ''' <summary>
-        ''' Library names are plural while stored kinds are singular; "all" matches every kind.
+        ''' True when the kind recorded for the id is the one wanted.
         ''' </summary>
         Private Function isWantedType(ByVal id As String, ByVal wanted As String) As Boolean
-            Try
-                Dim typ As String = "other"
-                If id <> "" Then typ = getTrackType(id)
-                If wanted = "musicvideos" Then wanted = "musicvideo"
-                If wanted = "movies" Then wanted = "movie"
-                Return wanted.ToLower = "all" Or typ.ToLower = wanted.ToLower
-            Catch
-                Return False
-            End Try
+            Return getTrackType(id) = wanted
         End Function
 
         ''' <summary>
@@ -242,21 +232,9 @@ Partial Module wmp
         End Sub
 
         ''' <summary>
-        ''' "playlist" keeps the playlist's own order; any other attribute sorts the current
-        ''' playlist by it.
+        ''' The only order asked for is "playlist", the playlist's own order, which is kept as it is.
         ''' </summary>
         Private Sub setOrderMode(ByVal attr As String)
-            If attr = "playlist" Then Exit Sub
-            Dim pl As IWMPPlaylist = itapp.currentPlaylist
-            Dim items As New List(Of IWMPMedia)
-            For i As Integer = 0 To pl.count - 1
-                items.Add(pl.Item(i))
-            Next
-            items.Sort(Function(a, b) String.Compare(a.getItemInfo(attr), b.getItemInfo(attr)))
-            pl.clear()
-            For Each m As IWMPMedia In items
-                pl.appendItem(m)
-            Next
         End Sub
 
     End Class

@@ -217,7 +217,6 @@ Partial Module wmp
             Next
 
             coll = itapp.mediaCollection.getByAttribute("MediaType", "video")
-            ' The audio and video counts are saved together as tracknumb.
 
             For ind = 0 To coll.count - 1
                 Dim tmp_rtng, tmp_mtdt_rtng As Integer

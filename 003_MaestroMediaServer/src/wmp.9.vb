@@ -573,7 +573,7 @@ Partial Module wmp
                             mypl3.appendItem(anitem)
                         End If
                     Next
-                    ' The queued playlist plays once every match is in it. An empty result still calls
+                    ' Playback starts after every match is queued. An empty result still calls
                     ' play on the emptied playlist.
                     itapp.currentPlaylist = mypl3
                     itapp.controls.play()

@@ -10,7 +10,7 @@ namespace MRG.Controls.UI
 {
 	public class LoadingCircle : Control
 	{
-		public enum StylePresets { MacOSX, Firefox, IE7, Custom }
+		public enum StylePresets { Firefox }
 
 		private readonly Timer timer = new Timer();
 		private int spoke;
@@ -42,17 +42,12 @@ namespace MRG.Controls.UI
 			set { timer.Enabled = value; Invalidate(); }
 		}
 
-		/// <summary>Sets the sizes of a known look; Firefox is a small circle of 9 thick spokes.</summary>
+		/// <summary>Sets the sizes of the look: Firefox is a small circle of 9 thick spokes.</summary>
 		public StylePresets StylePreset
 		{
 			set
 			{
-				switch (value)
-				{
-					case StylePresets.MacOSX: NumberSpoke = 12; SpokeThickness = 2; InnerCircleRadius = 5; OuterCircleRadius = 11; RotationSpeed = 80; break;
-					case StylePresets.Firefox: NumberSpoke = 9; SpokeThickness = 4; InnerCircleRadius = 6; OuterCircleRadius = 7; RotationSpeed = 80; break;
-					case StylePresets.IE7: NumberSpoke = 24; SpokeThickness = 4; InnerCircleRadius = 8; OuterCircleRadius = 9; RotationSpeed = 100; break;
-				}
+				NumberSpoke = 9; SpokeThickness = 4; InnerCircleRadius = 6; OuterCircleRadius = 7; RotationSpeed = 80;
 				Invalidate();
 			}
 		}

@@ -26,7 +26,6 @@ namespace Scripting
 		internal Folder(DirectoryInfo dir) { this.dir = dir; }
 
 		public string Name { get { return dir.Name; } }
-		public string Path { get { return dir.FullName; } }
 
 		/// <summary>The folders inside this one, by name.</summary>
 		public List<Folder> SubFolders { get { return dir.GetDirectories().OrderBy(d => d.Name).Select(d => new Folder(d)).ToList(); } }

@@ -90,10 +90,10 @@ namespace TormeTor
 
 		private static string Decode(string s) { return Uri.UnescapeDataString(s.Replace('+', ' ')); }
 
-		public void Add(HttpVariable HttpVariable) { items.Add(HttpVariable); }
-		public void Remove(object Index) { items.RemoveAt(Convert.ToInt32(Index)); }
 		public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
-		public HttpVariable Index(int Index) { return items[Index]; }
+		public void Add(HttpVariable HttpVariable) { throw new NotSupportedException(); }
+		public void Remove(object Index) { throw new NotSupportedException(); }
+		public HttpVariable Index(int Index) { throw new NotSupportedException(); }
 	}
 
 	/// <summary>
@@ -109,24 +109,17 @@ namespace TormeTor
 			return Regex.Replace(label.ToString().Substring(4), "(?<=[a-z])(?=[A-Z])", "-");
 		}
 
-		public string Item(int Index) { return Fields[Index][0] + ": " + Fields[Index][1]; }
+		public string Item(int Index) { throw new NotSupportedException(); }
 
+		/// <summary>The program adds its fields without Unique.</summary>
 		public int Add(HttpLabelConstants Label, string Value, bool Unique)
 		{
-			if (Unique) Remove(Label, 0);
 			Fields.Add(new string[] { FieldName(Label), Value });
 			return Fields.Count - 1;
 		}
 
-		public void Clear() { Fields.Clear(); }
-
-		public string Remove(HttpLabelConstants Label, int Index)
-		{
-			int at = 0;
-			string value = Find(Label, null, ref at);
-			if (at > 0) Fields.RemoveAt(at - 1);
-			return value;
-		}
+		public void Clear() { throw new NotSupportedException(); }
+		public string Remove(HttpLabelConstants Label, int Index) { throw new NotSupportedException(); }
 
 		/// <summary>
 		/// The value of the first field named by Label (or by LabelString when Label is httpNull)
@@ -172,24 +165,18 @@ namespace TormeTor
 
 		public void Add(Cookie Cookie) { items.Add(Cookie); }
 
-		public Cookie Remove(object Index)
-		{
-			Cookie c = Item(Index);
-			items.Remove(c);
-			return c;
-		}
+		public Cookie Remove(object Index) { throw new NotSupportedException(); }
 
 		public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
 	}
 
 	/// <summary>
-	/// The component's stream over memory: Write appends a string or bytes, the reads go on from
-	/// where the last read ended. The file-backed and pointer members are not part of the stand-in.
+	/// The component's stream over memory: Write appends a string or bytes, which the server sends.
+	/// The members the program does not call are not part of the stand-in.
 	/// </summary>
 	public class ManagedDartStream : DartStream
 	{
 		private readonly MemoryStream data = new MemoryStream();
-		private long readAt;
 
 		public int Write(object Buffer, int Count)
 		{
@@ -200,31 +187,13 @@ namespace TormeTor
 			return n;
 		}
 
-		public object ReadBytes(int Count)
-		{
-			byte[] all = data.ToArray();
-			int n = (int)Math.Max(0, Count > 0 ? Math.Min(Count, all.Length - readAt) : all.Length - readAt);
-			byte[] result = new byte[n];
-			Array.Copy(all, readAt, result, 0, n);
-			readAt += n;
-			return result;
-		}
-
-		public int Read(ref object Buffer, int Count)
-		{
-			byte[] bytes = (byte[])ReadBytes(Count);
-			Buffer = bytes;
-			return bytes.Length;
-		}
-
-		public string ReadString(int Count) { return Encoding.UTF8.GetString((byte[])ReadBytes(Count)); }
-
-		public void Clear() { data.SetLength(0); readAt = 0; }
-
 		public byte[] ToArray() { return data.ToArray(); }
 
-		public int get_SizeEx() { return (int)data.Length; }
-
+		public object ReadBytes(int Count) { throw new NotSupportedException(); }
+		public int Read(ref object Buffer, int Count) { throw new NotSupportedException(); }
+		public string ReadString(int Count) { throw new NotSupportedException(); }
+		public void Clear() { throw new NotSupportedException(); }
+		public int get_SizeEx() { throw new NotSupportedException(); }
 		public void SyncWrite(ref byte pcbuffer, int lbufferlength) { throw new NotSupportedException(); }
 		public void AsyncRead(ref byte pcbuffer, int lbufferlength, ref DartStream handle) { throw new NotSupportedException(); }
 		public void AsyncWrite(ref byte pcbuffer, int lbufferlength) { throw new NotSupportedException(); }
@@ -234,8 +203,8 @@ namespace TormeTor
 		public void CWrite(ref byte pcbuffer, int lbufferlength) { throw new NotSupportedException(); }
 		public void put_FileNameEx(string newVal) { throw new NotSupportedException(); }
 		public void Open(string FileName) { throw new NotSupportedException(); }
-		public void Close() { }
+		public void Close() { throw new NotSupportedException(); }
 		public void OpenExisting() { throw new NotSupportedException(); }
-		public bool get_Locked() { return false; }
+		public bool get_Locked() { throw new NotSupportedException(); }
 	}
 }

@@ -16,8 +16,8 @@ namespace TormeTor
 
 		private HttpListener listener;
 		private SynchronizationContext context;
-		private int localPort, localSecurePort, count;
-		private string localAddress = "", localSecureAddress = "";
+		private int localPort, count;
+		private string localAddress = "";
 
 		public bool ClientAuthentication { get; set; }
 		public Certificate Certificate { get; set; }
@@ -31,17 +31,17 @@ namespace TormeTor
 		public int SecureCount { get { return 0; } }
 		public int MaxMemBuffer { get; set; }
 		public string LocalAddress { get { return localAddress; } }
-		public string LocalSecureAddress { get { return localSecureAddress; } }
+		public string LocalSecureAddress { get { return ""; } }
 		public int LocalPort { get { return localPort; } }
-		public int LocalSecurePort { get { return localSecurePort; } }
+		public int LocalSecurePort { get { return 0; } }
 		public bool PlaceCookies { get; set; }
 		public bool PutLength { get; set; }
 		public bool UseTemp { get; set; }
 		public bool UseSessions { get; set; }
 
 		/// <summary>
-		/// Listens on http://LocalAddress:LocalPort/ (every address when it is empty); a secure port
-		/// of 0 or less means no HTTPS.
+		/// Listens on http://LocalAddress:LocalPort/ (every address when it is empty); the program
+		/// asks for no secure port, and none is served.
 		/// </summary>
 		public void Start(int LocalPort, int LocalSecurePort, string LocalAddress, string LocalSecureAddress, int Backlog = 0, int SecureBacklog = 0)
 		{
@@ -50,12 +50,9 @@ namespace TormeTor
 			HttpListener l = new HttpListener();
 			string host = string.IsNullOrEmpty(LocalAddress) ? "+" : LocalAddress;
 			l.Prefixes.Add("http://" + host + ":" + LocalPort + "/");
-			if (LocalSecurePort > 0)
-				l.Prefixes.Add("https://" + (string.IsNullOrEmpty(LocalSecureAddress) ? "+" : LocalSecureAddress) + ":" + LocalSecurePort + "/");
 			l.Start();
 			listener = l;
 			localPort = LocalPort; localAddress = LocalAddress ?? "";
-			localSecurePort = LocalSecurePort > 0 ? LocalSecurePort : 0; localSecureAddress = LocalSecurePort > 0 ? LocalSecureAddress ?? "" : "";
 			Thread t = new Thread(() => Listen(l));
 			t.IsBackground = true;
 			t.Start();

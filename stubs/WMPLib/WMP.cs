@@ -30,7 +30,6 @@ namespace WMPLib
 		IWMPMedia this[int lIndex] { get; }
 		void appendItem(IWMPMedia pIWMPMedia);
 		void insertItem(int lIndex, IWMPMedia pIWMPMedia);
-		void removeItem(IWMPMedia pIWMPMedia);
 		void clear();
 	}
 
@@ -63,7 +62,6 @@ namespace WMPLib
 	{
 		IWMPPlaylist getAll();
 		IWMPPlaylist getByName(string bstrName);
-		IWMPPlaylist getByGenre(string bstrGenre);
 		IWMPPlaylist getByAlbum(string bstrAlbum);
 		IWMPPlaylist getByAttribute(string bstrAttribute, string bstrValue);
 	}
@@ -131,7 +129,6 @@ namespace WMPLib
 				case "WM/Year": return d.Year.ToString();
 				case "WM/Lyrics": return d.Lyrics;
 				case "WM/PartOfSet": return "";
-				case "Duration": return d.Duration.ToString();
 				case "sourceURL": return sourceURL;
 				case "WM/MediaClassPrimaryID": return d.Kind == "music" ? "{D1607DBC-E323-4BE2-86A1-48A42A28441E}" : "{DB9830BD-3AB3-4FAB-8A37-1A995F7FF74B}";
 				case "WM/MediaClassSecondaryID":
@@ -147,15 +144,12 @@ namespace WMPLib
 			int.TryParse(bstrVal, out n);
 			switch (bstrItemName)
 			{
-				case "Title": case "Name": Data.Name = bstrVal; break;
 				case "Artist": case "Author": Data.Artist = bstrVal; break;
 				case "Album": Data.Album = bstrVal; break;
 				case "Genre": Data.Genre = bstrVal; break;
 				case "UserRating": Data.Rating = n; break;
-				case "WM/AlbumArtist": Data.AlbumArtist = bstrVal; break;
 				case "WM/TrackNumber": Data.TrackNumber = n; break;
 				case "WM/Year": Data.Year = n; break;
-				case "WM/Lyrics": Data.Lyrics = bstrVal; break;
 			}
 		}
 
@@ -182,7 +176,6 @@ namespace WMPLib
 		public IWMPMedia this[int lIndex] { get { return Items[lIndex]; } }
 		public void appendItem(IWMPMedia pIWMPMedia) { Items.Add(pIWMPMedia); }
 		public void insertItem(int lIndex, IWMPMedia pIWMPMedia) { Items.Insert(lIndex, pIWMPMedia); }
-		public void removeItem(IWMPMedia pIWMPMedia) { Items.Remove(pIWMPMedia); }
 		public void clear() { Items.Clear(); }
 	}
 
@@ -210,7 +203,6 @@ namespace WMPLib
 		}
 
 		public IWMPPlaylist getByName(string bstrName) { return getByAttribute("Title", bstrName); }
-		public IWMPPlaylist getByGenre(string bstrGenre) { return getByAttribute("Genre", bstrGenre); }
 		public IWMPPlaylist getByAlbum(string bstrAlbum) { return getByAttribute("Album", bstrAlbum); }
 	}
 

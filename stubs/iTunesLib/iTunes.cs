@@ -57,7 +57,7 @@ namespace iTunesLib
 	public interface IITFileOrCDTrack : IITTrack
 	{
 		string AlbumArtist { get; set; }
-		ITVideoKind VideoKind { get; set; }
+		ITVideoKind VideoKind { get; }
 		bool Compilation { get; set; }
 	}
 
@@ -96,7 +96,6 @@ namespace iTunesLib
 
 	public interface IITSource
 	{
-		string Name { get; }
 		IITPlaylistCollection Playlists { get; }
 	}
 
@@ -170,7 +169,6 @@ namespace iTunesLib
 					default: return ITVideoKind.ITVideoKindNone;
 				}
 			}
-			set { Data.Kind = value == ITVideoKind.ITVideoKindMusicVideo ? "music video" : value == ITVideoKind.ITVideoKindMovie ? "movie" : value == ITVideoKind.ITVideoKindTVShow ? "tv show" : "music"; }
 		}
 
 		public void Play() { Player.Play(this); }
@@ -238,7 +236,6 @@ namespace iTunesLib
 				searchFields == ITPlaylistSearchField.ITPlaylistSearchFieldArtists ? has(t.Artist) :
 				searchFields == ITPlaylistSearchField.ITPlaylistSearchFieldAlbums ? has(t.Album) :
 				searchFields == ITPlaylistSearchField.ITPlaylistSearchFieldSongNames ? has(t.Name) :
-				searchFields == ITPlaylistSearchField.ITPlaylistSearchFieldComposers ? false :
 				has(t.Name) || has(t.Artist) || has(t.Album) || has(t.Genre)).ToList();
 			return found.Count == 0 ? null : new TrackCollection(this, found);
 		}
@@ -254,7 +251,6 @@ namespace iTunesLib
 
 	public class Source : IITSource
 	{
-		public string Name { get { return "Library"; } }
 		public IITPlaylistCollection Playlists { get { return new PlaylistCollection(); } }
 	}
 

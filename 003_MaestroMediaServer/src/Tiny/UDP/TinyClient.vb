@@ -1,6 +1,3 @@
-Imports System.Net.Sockets
-Imports System.Threading
-
 Namespace Tiny.UDP
 
     ''' <summary>
@@ -8,12 +5,10 @@ Namespace Tiny.UDP
     ''' </summary>
     Public Enum EncodingType
         ASCII
-        UTF8
-        Unicode
     End Enum
 
     ''' <summary>
-    ''' Receives UDP datagrams on ClientPort; each one is decoded with Encode into Message and
+    ''' Receives UDP datagrams on ClientPort; each one is decoded as ASCII text into Message and
     ''' AfterReceive is raised on the receiving thread.
     ''' </summary>
     Public Class TinyClient
@@ -21,10 +16,10 @@ Namespace Tiny.UDP
 
         Private _port As Integer = 0
         Private _encode As EncodingType = EncodingType.ASCII
-        Private _protocol As ProtocolType = ProtocolType.Udp
+        Private _protocol As Sockets.ProtocolType = Sockets.ProtocolType.Udp
         Private _message As String = ""
-        Private udp As UdpClient
-        Private th As Thread
+        Private udp As Sockets.UdpClient
+        Private th As Threading.Thread
 
         Public Property ClientPort() As Integer
             Get
@@ -45,12 +40,12 @@ Namespace Tiny.UDP
             End Set
         End Property
 
-        Public Property Protocol() As ProtocolType
+        Public Property Protocol() As Sockets.ProtocolType
             Get
                 Return _protocol
             End Get
-            Set(ByVal value As ProtocolType)
-                If value <> ProtocolType.Udp Then Throw New ProtocolNotSupportedException()
+            Set(ByVal value As Sockets.ProtocolType)
+                If value <> Sockets.ProtocolType.Udp Then Throw New ProtocolNotSupportedException()
                 _protocol = value
             End Set
         End Property
@@ -66,9 +61,9 @@ Namespace Tiny.UDP
 
         Public Sub Start()
             [Stop]()
-            udp = New UdpClient(_port)
-            Dim u As UdpClient = udp
-            th = New Thread(Sub() Listen(u))
+            udp = New Sockets.UdpClient(_port)
+            Dim u As Sockets.UdpClient = udp
+            th = New Threading.Thread(Sub() Listen(u))
             th.IsBackground = True
             th.Start()
         End Sub
@@ -78,7 +73,7 @@ Namespace Tiny.UDP
             udp = Nothing
         End Sub
 
-        Private Sub Listen(ByVal u As UdpClient)
+        Private Sub Listen(ByVal u As Sockets.UdpClient)
             Dim from As New System.Net.IPEndPoint(System.Net.IPAddress.Any, 0)
             Do
                 Dim data As Byte()
@@ -87,14 +82,7 @@ Namespace Tiny.UDP
                 Catch
                     Exit Do
                 End Try
-                Select Case _encode
-                    Case EncodingType.UTF8
-                        _message = System.Text.Encoding.UTF8.GetString(data)
-                    Case EncodingType.Unicode
-                        _message = System.Text.Encoding.Unicode.GetString(data)
-                    Case Else
-                        _message = System.Text.Encoding.ASCII.GetString(data)
-                End Select
+                _message = System.Text.Encoding.ASCII.GetString(data)
                 RaiseEvent AfterReceive(Me, EventArgs.Empty)
             Loop
         End Sub
