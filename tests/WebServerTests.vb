@@ -78,18 +78,13 @@ Public Class WebServerTests
         Assert.Contains("_port=9001&server1_name=Loft&server1_visible=false", list)
         Assert.Equal("&sendstatus=success", ServerThread.Ask(Url("/poll?command=removeserver&ip=127.0.0.2&port=9001")))
         Assert.DoesNotContain("Loft", ServerThread.Ask(Url("/poll?command=getservers")))
-    End Sub
-
-    <Fact>
-    Public Sub AServerNeedsAnIpAndAPort()
-        Maestro_Media_Server.My.MySettings.Default.servers = New ArrayList
-        Maestro_Media_Server.My.MySettings.Default.hservs = New Hashtable
+        ' Adding and removing need both an ip and a port.
         Assert.Equal("&sendstatus=failure", ServerThread.Ask(Url("/poll?command=addserver&name=Nowhere&port=8646")))
         ServerThread.Ask(Url("/poll?command=addserver&name=Den&ip=127.0.0.6&port=9100"))
         Assert.Equal("&sendstatus=failure", ServerThread.Ask(Url("/poll?command=removeserver&ip=127.0.0.6")))
-        Dim list As String = ServerThread.Ask(Url("/poll?command=getservers"))
+        list = ServerThread.Ask(Url("/poll?command=getservers"))
         Assert.DoesNotContain("Nowhere", list)
-        Assert.Contains("Den", list)
+        Assert.Contains("127.0.0.6", list)
     End Sub
 
     <Fact>
