@@ -107,18 +107,20 @@ Partial Module itunes
                     If Not genrelist.Contains(vl) Then
                         genrelist.Add(vl)
                     End If
+                    ' The artist is listed in the form every list holds it.
+                    Dim listedArtist As String = LCase(cropName(tmpTrack.Artist))
                     If genreartists.Contains(LCase(vl)) Then
                         Dim tmplst As List(Of String)
                         tmplst = genreartists(LCase(vl))
                         ' Each genre's artist list holds each artist only once.
-                        If Not tmplst.Contains(LCase(cropName(tmpTrack.Artist))) Then
-                            tmplst.Add(LCase(cropName(tmpTrack.Artist)))
+                        If Not tmplst.Contains(listedArtist) Then
+                            tmplst.Add(listedArtist)
                             genreartists(LCase(vl)) = tmplst
                         End If
                     Else
                         Dim toadd As New List(Of String)
                         toadd.Clear()
-                        toadd.Add(LCase(cropName(tmpTrack.Artist)))
+                        toadd.Add(listedArtist)
                         genreartists(LCase(vl)) = toadd
                     End If
                     spot_gnr(tmpTrack.TrackDatabaseID.ToString) = LCase(vl)

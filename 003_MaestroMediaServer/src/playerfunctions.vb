@@ -21,7 +21,6 @@ Partial Public Class playerfunctions
             Dim albumLetter As String = ""
             Dim genre As String = ""
             Dim trackid As String = ""
-            Dim rtng As Integer = 0
             Dim tmptracktype As String = ""
             Dim tempAlbumArtist As Object = "", tempAlbum As Object = ""
             ' Item indexes in the iTunes collection start at 1, and this loop includes both ends.
