@@ -57,6 +57,8 @@ Public Class DiscoveryTests
         server.OnUi(Sub()
                         f = New addserver()
                         f.Show()
+                        ' Ports run to five digits.
+                        Assert.Equal(5, f.port.MaxLength)
                         f.ip.Text = "127.0.0.1"
                         f.port.Text = CStr(server.port)
                         ServerThread.Press(f.testbut)
@@ -106,6 +108,25 @@ Public Class DiscoveryTests
         broadcastlistener.servers.Clear()
         broadcastlistener.processMessage("MMSSERVER:127.0.0.3:9001:Attic:MMSSERVER")
         Assert.Contains("&server1_ip=127.0.0.3&server1_port=9001&server1_name=Attic&server1_visible=false", CStr(HSPI.getServers()))
+        ' A heard server has no saved entry: after its edit the list comes back.
+        server.OnUi(Sub()
+                        list = Maestro_Media_Server.My.MyProject.Forms.servers
+                        list.Show()
+                        list.serverlist.SelectedIndex = list.serverlist.Items.IndexOf("127.0.0.3:9001 - Attic")
+                        ServerThread.Press(list.editbut)
+                        ServerThread.Press(Maestro_Media_Server.My.MyProject.Forms.editserver.okbut)
+                    End Sub)
+        WaitFor(Function()
+                    list = Maestro_Media_Server.My.MyProject.Forms.servers
+                    Return list.serverlist.Items.Count = 1 AndAlso Not list.Controls.Find("lcirc", True)(0).Visible
+                End Function, 12)
+        ' Ticking the box of the item already selected is kept when the dialog closes.
+        server.OnUi(Sub()
+                        list.serverlist.SelectedIndex = 0
+                        list.serverlist.SetItemChecked(0, True)
+                        ServerThread.Press(list.okbut)
+                    End Sub)
+        Assert.Equal(0, settings.hservs("127.0.0.3:9001"))
     End Sub
 
     <Fact>

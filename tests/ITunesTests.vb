@@ -38,6 +38,7 @@ Public Class ITunesTests
         Assert.Equal("&libraryloading=false&hasmusic=true&hasmusicvideos=true&hasmovies=false&hastv=false&sendstatus=success", Ask("getlibrarytypes"))
         Ask("setlibrary", "musicvideos")
         Assert.EndsWith("&num=1&listing1=beatles&listing1_type=musicvideo", Ask("viewlibrary", "artists", "all"))
+        Assert.EndsWith("&listing1=clips&listing1_artist=beatles&listing1_type=musicvideo", Ask("viewlibrary", "albumlist", "", "all", "", "false"))
         Ask("setlibrary", "music")
         Assert.Contains("&num=3&listing1=2pac&listing1_type=music", Ask("viewlibrary", "artists", "all"))
     End Sub
@@ -67,6 +68,9 @@ Public Class ITunesTests
         Dim tracks As String = Ask("getplaylisttracks", "Mine")
         Assert.Contains("&track4=Delta&track4_id=4", tracks)
         Assert.Contains("&num=4&", tracks)
+        ' A track the library does not hold leaves the playlist as it was.
+        Assert.Equal("&sendstatus=failure", Ask("updateplaylist", "Mine", "5:99", "1"))
+        Assert.Contains("&num=4&", Ask("getplaylisttracks", "Mine"))
         Ask("updateplaylist", "Mine", "5:4", "0")
         Assert.Contains("&track1=Epsilon&track1_id=5&track1_artist=2Pac&track1_album=Me&track1_time=250&track1_type=music&track2=Delta", Ask("getplaylisttracks", "Mine"))
         Assert.Contains("&list1=Mine&list1_image1=%2fhomeface%2fmodules%2fmusic%2f_albumimages%2fbeatleshelp.jpg", Ask("getplaylistimages", "Mine"))
@@ -75,6 +79,14 @@ Public Class ITunesTests
         Assert.Contains("&currenttrack=Epsilon&currenttrackid=5", Ask("getcurrenttrack"))
         Ask("deleteplaylist", "Mine")
         Assert.Contains("&num=0", Ask("getplaylists", "user"))
+        ' Nothing is playing now.
+        Assert.Contains("&song=&songid=&artst=", Ask("getcurrentinfo"))
+        ' Tracks added to a name not saved before make a playlist of it.
+        Ask("saveplaylist", "R&B", "1:2", "false")
+        Assert.Contains("&num=2&", Ask("getplaylisttracks", "R&B"))
+        Ask("startplaylist", "R&B", "0")
+        Assert.Contains("&currentplaylist=R%26B", Ask("getplaylists", "user"))
+        Ask("deleteplaylist", "R&B")
     End Sub
 
     <Fact>
@@ -104,7 +116,7 @@ Public Class ITunesTests
         Assert.Contains("&song=Alpha+Song", info)
         Assert.Contains("&elapsedtime=30", info)
         Assert.Contains("&currentmode=paused", info)
-        Assert.Equal("&sendstatus=success&songname=Alpha Song&songartist=Abba&lyrics=la+la%0ala", Ask("getlyrics"))
+        Assert.Equal("&sendstatus=success&songname=Alpha+Song&songartist=Abba&lyrics=la+la%0ala", Ask("getlyrics"))
         Ask("setplaymode", "stop")
         Assert.Contains("&currentmode=stopped", Ask("getcurrentinfo"))
     End Sub
@@ -116,6 +128,9 @@ Public Class ITunesTests
         Assert.Contains("&songrating=2", Ask("gettrackinfo", "4"))
         Assert.Contains("&sendstatus=success", Ask("settrackinfo", "4", "genre", "Disco"))
         Assert.Contains("&songgenre=Disco", Ask("gettrackinfo", "4"))
+        ' An id the library does not hold.
+        Assert.Contains("&songname=&songartist=&", Ask("gettrackinfo", "99"))
+        Assert.Contains("&sendstatus=failure", Ask("settrackinfo", "99", "genre", "Disco"))
         Assert.EndsWith("&num=1&listing1=beatles&listing1_type=all", Ask("viewlibrary", "artistbygenre", "", "", "disco"))
         ' The rewritten cache still holds the whole library for the next start.
         Environment.SetEnvironmentVariable("MEDIA_LIBRARY", Path.Combine(Folder, "none.txt"))
@@ -134,9 +149,37 @@ Public Class ITunesTests
         Assert.Contains("&num=5&listing1=Alpha+Song", reply)
         Assert.Contains("&listing4=", reply)
         Assert.DoesNotContain("&listing5=", reply)
+        ' Titled "Nothing" and pop: no track is both.
+        Assert.Contains("&num=0", Ask("runspotlight", "1:::::7:::::2:::::Nothing$$$$$1:::::2:::::pop", "false"))
+        ' Three stars or more, after Delta is rated two.
+        Ask("setrating", "4", "2")
+        Assert.Contains("&num=2&", Ask("runspotlight", "1:::::1:::::3", "false"))
         Ask("playtracks", "1", "")
         Ask("playspotlight", "1:::::5:::::2:::::2pac")
         Assert.Contains("&currenttrack=Epsilon", Ask("getcurrenttrack"))
+    End Sub
+
+    <Fact>
+    Public Sub AOneLineCacheIsRead()
+        staticinfo.writeFile("librarytype||||||||||music")
+        Assert.True(staticinfo.readFile())
+        Assert.Equal("music", staticinfo.readVar("librarytype"))
+    End Sub
+
+    <Fact>
+    Public Sub ATallOrWidePictureStillGetsItsThumbnails()
+        For Each size As System.Drawing.Size In {New System.Drawing.Size(100, 900), New System.Drawing.Size(900, 100)}
+            Dim made As String = Path.Combine(Folder, "thumb.jpg")
+            Dim large As String = Path.Combine(Folder, "large.jpg")
+            File.Delete(made)
+            File.Delete(large)
+            Using b As New System.Drawing.Bitmap(size.Width, size.Height)
+                misc.resizeCurrentImage(b, made)
+                misc.resizeLargeImage(b, large)
+            End Using
+            Assert.True(File.Exists(made), size.ToString())
+            Assert.True(File.Exists(large), size.ToString())
+        Next
     End Sub
 
     <Fact>

@@ -145,6 +145,12 @@ Public Class ShortcutTests
                         seen.Add(ServerThread.Opened("wizard6").Name)
                         ServerThread.Press("wizard6", "cancelbut")
                         seen.Add(ServerThread.Opened("wizard7").Name)
+                        ' With no address chosen OK waits for one.
+                        Dim none As wizard5 = Maestro_Media_Server.My.MyProject.Forms.wizard5
+                        none.Show()
+                        ServerThread.Press(none.okbut)
+                        Assert.True(none.Visible)
+                        none.Close()
                         ' A chosen address (a host with several).
                         For Each kind As String In {"browser", "fullscreen"}
                             settings.browsertype = kind

@@ -64,6 +64,9 @@ Public Class WebServerTests
         Assert.Equal("Maestro Media Server", ServerThread.Ask(Url("/poll?command=getservername")))
         Assert.Equal("&sendstatus=success", ServerThread.Ask(Url("/poll"), "command=setservervalue&name=minicolor&value=ff8800"))
         Assert.Contains("#ff8800", ServerThread.Ask(Url("/homeface/mini/index_flash7.html")))
+        ' The server's own settings are not the clients' to change.
+        ServerThread.Ask(Url("/poll"), "command=setservervalue&name=ipaddy&value=1")
+        Assert.Equal(CStr(server.port), Maestro_Media_Server.My.MySettings.Default.ipaddy)
         Assert.StartsWith("&version=", ServerThread.Ask(Url("/poll?command=getversion")))
         Assert.Equal("&sendstatus=failure", ServerThread.Ask(Url("/poll?command=nosuchcommand")))
     End Sub

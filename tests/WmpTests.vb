@@ -30,6 +30,7 @@ Public Class WmpTests
         Assert.Equal("&libraryloading=false&hasmusic=true&hasmusicvideos=false&hasmovies=true&hastv=false&sendstatus=success", Ask("getlibrarytypes"))
         Ask("setlibrary", "movies")
         Assert.EndsWith("&num=1&listing1=clip&listing1_type=movie", Ask("viewlibrary", "artists", "all"))
+        Assert.EndsWith("&listing1=clips&listing1_artist=clip&listing1_type=movie", Ask("viewlibrary", "albumlist", "", "all", "", "false"))
         Ask("setlibrary", "music")
         Assert.EndsWith("&num=3&listing1=2pac&listing1_type=music&listing2=abba&listing2_type=music&listing3=beatles&listing3_type=music", Ask("viewlibrary", "artists", "all"))
     End Sub
@@ -58,6 +59,9 @@ Public Class WmpTests
         Dim tracks As String = Ask("getplaylisttracks", "Mine")
         Assert.Contains("&track4=Delta&track4_id=" & WmpId(4), tracks)
         Assert.Contains("&num=4&", tracks)
+        ' A track the library does not hold leaves the playlist as it was.
+        Assert.Equal("&sendstatus=failure", Ask("updateplaylist", "Mine", Ids(5, 99), "1"))
+        Assert.Contains("&num=4&", Ask("getplaylisttracks", "Mine"))
         Ask("updateplaylist", "Mine", Ids(5, 4), "0")
         Assert.Contains("&list1=Mine&list1_image1=%2fhomeface%2fmodules%2fmusic%2f_albumimages%2fbeatleshelp.jpg", Ask("getplaylistimages", "Mine"))
         Ask("startplaylist", "Mine", "0")
@@ -97,7 +101,7 @@ Public Class WmpTests
         Assert.Contains("&song=Alpha+Song", info)
         Assert.Contains("&elapsedtime=30", info)
         Assert.Contains("&currentmode=paused", info)
-        Assert.Contains("&lyrics=la+la%0ala", Ask("getlyrics"))
+        Assert.Contains("&songname=Alpha+Song&songartist=Abba&lyrics=la+la%0ala", Ask("getlyrics"))
         Ask("setshufflemode", "on")
         Assert.Contains("&shuffle=on", Ask("getcurrentinfo"))
         Ask("setplaymode", "stop")
@@ -122,6 +126,7 @@ Public Class WmpTests
         Assert.Contains("&songrating=2", Ask("gettrackinfo", WmpId(4)))
         Assert.Contains("&sendstatus=success", Ask("settrackinfo", WmpId(4), "genre", "Disco"))
         Assert.Contains("&songgenre=Disco", Ask("gettrackinfo", WmpId(4)))
+        Assert.Contains("&songname=&songartist=&", Ask("gettrackinfo", WmpId(99)))
         Environment.SetEnvironmentVariable("MEDIA_LIBRARY", Path.Combine(Folder, "none.txt"))
         HSPI.start()
         Assert.Contains("&listing3=beatles", Ask("viewlibrary", "artists", "all"))
@@ -142,6 +147,25 @@ Public Class WmpTests
         Assert.Contains("&currenttrack=Clip", Ask("getcurrenttrack"))
         Ask("playspotlight", "1:::::5:::::2:::::2pac")
         Assert.Contains("&currenttrack=Epsilon", Ask("getcurrenttrack"))
+        ' Jazz and a title with an "a": no track is both. Then pop, or else rock.
+
+        Assert.Contains("&num=0", Ask("runspotlight", "1:::::2:::::jazz$$$$$1:::::7:::::1:::::a", "false"))
+        Assert.Contains("&num=5&", Ask("runspotlight", "1:::::2:::::pop$$$$$2:::::2:::::rock", "false"))
+        ' A year before no year given matches nothing; a blank rating is no star.
+        Assert.Contains("&num=0", Ask("runspotlight", "1:::::3:::::1", "false"))
+        Ask("setrating", WmpId(5), "")
+        Assert.Contains("&num=4&", Ask("runspotlight", "1:::::1:::::1", "false"))
+        ' Tracks the cache holds and the player no longer has are not listed.
+        Environment.SetEnvironmentVariable("MEDIA_LIBRARY", Path.Combine(Folder, "none.txt"))
+        HSPI.start()
+        Assert.EndsWith("&num=0", Ask("runspotlight", "1:::::1:::::1", "false"))
+    End Sub
+
+    <Fact>
+    Public Sub AnArtistNamedWithTheIsFoundInItsGenre()
+        File.AppendAllLines(LibraryFile, {Track("Substitute", "The Who", "Singles", "Rock", "1966", "1", "0", "230", "music", "0", "", "")})
+        Ask("refreshlibrary")
+        Assert.Contains("&listing1=Substitute", Ask("viewlibrary", "songsbygenre", "who, the", "", "rock"))
     End Sub
 
     <Fact>

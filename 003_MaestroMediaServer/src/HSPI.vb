@@ -40,12 +40,12 @@ Public Class HSPI
                 finfo1 = New IO.FileInfo(DEBUG_FILE)
                 If finfo1.Length > 100000 Then
                     IO.File.Delete(DEBUG_FILE)
-                    IO.File.Create(DEBUG_FILE).Write(System.Text.Encoding.ASCII.GetBytes(txt), 0, System.Text.Encoding.ASCII.GetBytes(txt).Length)
+                    IO.File.WriteAllBytes(DEBUG_FILE, System.Text.Encoding.ASCII.GetBytes(txt))
                 Else
                     IO.File.AppendAllText(DEBUG_FILE, txt & vbCrLf)
                 End If
             Else
-                IO.File.Create(DEBUG_FILE).Write(System.Text.Encoding.ASCII.GetBytes(txt), 0, System.Text.Encoding.ASCII.GetBytes(txt).Length)
+                IO.File.WriteAllBytes(DEBUG_FILE, System.Text.Encoding.ASCII.GetBytes(txt))
             End If
         End If
     End Sub
@@ -923,9 +923,9 @@ Public Class HSPI
         servstr.Clear()
 
         For Each sitem In broadcastlistener.servers
-            ' Entries are split on ":" as ip:port:name, so a name that contains a colon is cut at
-            ' its first colon.
-            sitem2 = Split(sitem, ":")
+            ' Entries are split on their first two colons as ip:port:name, so a name keeps its own
+            ' colons.
+            sitem2 = Split(sitem, ":", 3)
             scount = scount + 1
             datout = datout & "&server" & CStr(scount) & "_ip=" & misc.encode(sitem2(0))
             datout = datout & "&server" & CStr(scount) & "_port=" & misc.encode(sitem2(1))
@@ -944,7 +944,7 @@ Public Class HSPI
         Next
 
         For Each sitem In My.Settings.servers
-            sitem2 = Split(sitem, ":")
+            sitem2 = Split(sitem, ":", 3)
             If servstr.Contains(sitem2(0) & ":" & sitem2(1)) = False Then
                 servstr.Add(sitem2(0) & ":" & sitem2(1))
                 scount = scount + 1

@@ -100,7 +100,7 @@ Partial Class addserver
         Me.port.BackColor = System.Drawing.Color.WhiteSmoke
         Me.port.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.port.Location = New System.Drawing.Point(12, 131)
-        Me.port.MaxLength = 4
+        Me.port.MaxLength = 5
         Me.port.Name = "port"
         Me.port.Size = New System.Drawing.Size(89, 24)
         Me.port.TabIndex = 36

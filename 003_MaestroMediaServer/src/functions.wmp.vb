@@ -632,7 +632,7 @@ Partial Module wmp
                 ' A named current playlist is reported only when it matches a playlist with the
                 ' same media class IDs. Otherwise an empty name is sent.
                 If foundit Then
-                    outurl &= "&currentplaylist=" & itapp.currentPlaylist.name
+                    outurl &= "&currentplaylist=" & encode(itapp.currentPlaylist.name)
                 Else
                     outurl &= "&currentplaylist="
                 End If
@@ -722,7 +722,7 @@ Partial Module wmp
             ' "undefined" is treated like an empty song id. Both start playback with play()
             ' instead of a chosen track.
             If ssong <> "" And ssong <> "undefined" Then
-                For S = 0 To itapp.currentPlaylist.count
+                For S = 0 To itapp.currentPlaylist.count - 1
                     If itapp.currentPlaylist.Item(S).getItemInfo("TrackingID") = ssong Then
                         ' The loop does not stop at a match. If several entries share the id, the
                         ' last one played is the one left playing.

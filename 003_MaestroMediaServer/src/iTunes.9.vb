@@ -54,12 +54,13 @@ Partial Public Class playerfunctions
             For cycle1 = 0 To slts(test).Count - 1
 
                 ' slts holds its groups as Object, so the cast is needed to index into the List(Of
-                ' String).
-                Dim crt() As String = Split(CType(slts(test), List(Of String))(cycle1), ":::::")
+                ' String). A criterion without its operand reads it as empty.
+                Dim crt() As String = Split(CType(slts(test), List(Of String))(cycle1) & ":::::", ":::::")
 
                 ' The first criterion of a group seeds cats from the whole library tables. Each
-                ' later criterion only narrows cats, so the criteria inside a group are ANDed.
-                If cats.Count < 1 Then
+                ' later criterion only narrows cats, even when it is empty, so the criteria inside
+                ' a group are ANDed.
+                If cycle1 = 0 Then
 
                     ' Without inversion, rating n keeps tracks rated n or more. With crt(0) = "3"
                     ' it keeps tracks rated below n, plus unrated ones. For example, inverted 3
@@ -143,18 +144,18 @@ Partial Public Class playerfunctions
                     ElseIf crt(1) = "3" Then 'Year
                         ' Int truncates the operand, so "1999.9" becomes "1999". It is stored back
                         ' as a string because crt is a String array, and the comparisons below are
-                        ' late-bound. The narrowing branch further down uses crt(3) without this
-                        ' truncation.
+                        ' late-bound, against Val of it (0 for an empty operand). The narrowing
+                        ' branch further down uses crt(3) without this truncation.
                         crt(3) = Int(crt(3))
                         Dim mydic As DictionaryEntry
                         For Each mydic In spot_yr
                             If crt(0) = "3" Then 'Not
                                 If crt(2) = "1" Then
-                                    If mydic.Value > crt(3) Then
+                                    If mydic.Value > Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value < crt(3) Then
+                                    If mydic.Value < Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
@@ -163,11 +164,11 @@ Partial Public Class playerfunctions
                                 ' operator keeps years from crt(3) on. Inverted, they keep
                                 ' strictly later and strictly earlier years respectively.
                                 If crt(2) = "1" Then 'Is after or equal to...
-                                    If mydic.Value <= crt(3) Then
+                                    If mydic.Value <= Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value >= crt(3) Then
+                                    If mydic.Value >= Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
@@ -179,11 +180,11 @@ Partial Public Class playerfunctions
                         For Each mydic In spot_bpm
                             If crt(0) = "3" Then 'Not
                                 If crt(2) = "1" Then
-                                    If mydic.Value < crt(3) Then
+                                    If mydic.Value < Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value > crt(3) Then
+                                    If mydic.Value > Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
@@ -192,11 +193,11 @@ Partial Public Class playerfunctions
                                 ' tempos below it. A track exactly at crt(3) is dropped by every
                                 ' BPM test, inverted or not.
                                 If crt(2) = "1" Then 'Less Than
-                                    If mydic.Value > crt(3) Then
+                                    If mydic.Value > Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value < crt(3) Then
+                                    If mydic.Value < Val(crt(3)) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
@@ -340,21 +341,21 @@ Partial Public Class playerfunctions
                         For cycle2 = 0 To empties.Count - 1
                             If crt(0) = "3" Then 'Not
                                 If crt(2) = "1" Then
-                                    If spot_yr(empties(cycle2)) > crt(3) Then
+                                    If spot_yr(empties(cycle2)) > Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 Else
-                                    If spot_yr(empties(cycle2)) < crt(3) Then
+                                    If spot_yr(empties(cycle2)) < Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 End If
                             Else
                                 If crt(2) = "1" Then 'Is after or equal to...
-                                    If spot_yr(empties(cycle2)) <= crt(3) Then
+                                    If spot_yr(empties(cycle2)) <= Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 Else
-                                    If spot_yr(empties(cycle2)) >= crt(3) Then
+                                    If spot_yr(empties(cycle2)) >= Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 End If
@@ -364,21 +365,21 @@ Partial Public Class playerfunctions
                         For cycle2 = 0 To empties.Count - 1
                             If crt(0) = "3" Then 'Not
                                 If crt(2) = "1" Then
-                                    If spot_bpm(empties(cycle2)) < crt(3) Then
+                                    If spot_bpm(empties(cycle2)) < Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 Else
-                                    If spot_bpm(empties(cycle2)) > crt(3) Then
+                                    If spot_bpm(empties(cycle2)) > Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 End If
                             Else
                                 If crt(2) = "1" Then 'Less Than
-                                    If spot_bpm(empties(cycle2)) > crt(3) Then
+                                    If spot_bpm(empties(cycle2)) > Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 Else
-                                    If spot_bpm(empties(cycle2)) < crt(3) Then
+                                    If spot_bpm(empties(cycle2)) < Val(crt(3)) Then
                                         cats.Add(empties(cycle2))
                                     End If
                                 End If

@@ -70,7 +70,7 @@ Partial Module itunes
             If itapp.CurrentPlaylist.Name = "" Then
                 retstring = retstring & "&currentplaylist="
             Else
-                retstring = retstring & "&currentplaylist=" & itapp.CurrentPlaylist.Name
+                retstring = retstring & "&currentplaylist=" & misc.encode(itapp.CurrentPlaylist.Name)
             End If
             getPlaylists = retstring
             Exit Function
@@ -82,6 +82,7 @@ Partial Module itunes
             ' the newly started playlist keeps the listener's previous settings.
             Dim cur_shuffle As Boolean = itapp.CurrentPlaylist.Shuffle
             cur_repeat = itapp.CurrentPlaylist.SongRepeat
+            If itapp.LibrarySource.Playlists.ItemByName(pl) Is Nothing Then Return "&sendstatus=failure"
             ' The client may send "undefined" when no song was chosen, which is treated the same
             ' as an empty value.
             If ssong <> "" And ssong <> "undefined" Then
@@ -113,12 +114,15 @@ Partial Module itunes
             On Error Resume Next
             ' Ratings arrive on a 1 to 5 scale and are stored on the 0 to 100 track scale, so 4
             ' becomes 80; trackdb maps the song id to the track's index in the library playlist.
+            ' The spotlight cache keeps stars, as the rebuild stores them.
+            If Not trackdb.Contains(sngid) Or Not IsNumeric(rt) Then Return "&sendstatus=failure"
             itapp.LibraryPlaylist.Tracks.Item(CInt(trackdb(sngid))).Rating = CInt(rt) * 20
-            spot_rtng(sngid.ToString) = CInt(rt) * 20
+            spot_rtng(sngid.ToString) = CInt(rt)
             setRating = "&sendstatus=success"
         End Function
         Public Function setPlayerPosition(ByVal ps As String) As String
             On Error Resume Next
+            If Not IsNumeric(ps) Then Return "&sendstatus=failure"
             ' Seeking also starts playback.
             itapp.PlayerPosition = CInt(ps)
             itapp.Play()

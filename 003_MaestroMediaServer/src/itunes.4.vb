@@ -396,8 +396,10 @@ Partial Module itunes
                 itapp.LibrarySource.Playlists.ItemByName(nm).Delete()
                 userplaylist = itapp.CreatePlaylist(nm)
             Else
-                ' Without delold, tracks are appended to the existing playlist of that name.
+                ' Without delold, tracks are appended to the existing playlist of that name, made
+                ' new when there is none.
                 userplaylist = itapp.LibrarySource.Playlists.ItemByName(nm)
+                If userplaylist Is Nothing Then userplaylist = itapp.CreatePlaylist(nm)
             End If
 
             ' In VB a string equal to Nothing also matches "", so empty ids returns here, after

@@ -10,8 +10,9 @@ Partial Module itunes
 
 
         Public Function updatePlaylist(ByVal nm As String, ByVal ids As String, ByVal spos As Integer) As String
-            ' Any failing COM call is skipped and execution continues with the next line, so this
-            ' method always ends by returning "&sendstatus=success".
+            ' Any failing COM call is skipped and execution continues with the next line. A track
+            ' that can't be added to the new copy ends it with "&sendstatus=failure" before the old
+            ' playlist is touched.
             On Error Resume Next
             Dim oldplaylist As iTunesLib.IITUserPlaylist
             Dim tempplaylist As iTunesLib.IITUserPlaylist
@@ -31,7 +32,7 @@ Partial Module itunes
             Dim nopl As Boolean = False
             ' When no playlist nm is found it is created directly; otherwise the new contents are
             ' built in a "__"-prefixed copy and swapped in below.
-            If IsDBNull(itapp.LibrarySource.Playlists.ItemByName(nm)) Then
+            If itapp.LibrarySource.Playlists.ItemByName(nm) Is Nothing Then
                 nopl = True
                 tempplaylist = itapp.CreatePlaylist(nm)
             Else
@@ -85,6 +86,7 @@ Partial Module itunes
                 End If
 
             End If
+            Err.Clear()
             ' spos = 1 means the new ids replace the whole playlist.
             If spos = 1 Then
                 For a = 0 To arr.Length - 1
@@ -107,6 +109,11 @@ Partial Module itunes
                     tempplaylist.AddTrack(itapp.LibraryPlaylist.Tracks(CType(trackdb(arr(a)), Integer)))
 
                 Next
+            End If
+            If Err.Number <> 0 Then
+                tempplaylist.Delete()
+                If playing Then itapp.Play()
+                Return "&sendstatus=failure"
             End If
             If nopl = False Then
                 ' Issued three times so up to three playlists sharing this name are removed; under
@@ -402,7 +409,7 @@ tempplaylist.Tracks(a).Name
                     If st(3) = "nothing" Then st(3) = ""
 
 
-                    t = t & "&list" & disp & "=" & list(i)
+                    t = t & "&list" & disp & "=" & misc.encode(list(i))
                     t = t & "&list" & disp & "_image1=" & misc.encode(st(0))
                     t = t & "&list" & disp & "_image2=" & misc.encode(st(1))
                     t = t & "&list" & disp & "_image3=" & misc.encode(st(2))

@@ -32,7 +32,7 @@ Partial Module itunes
             ' trackdb maps the caller's id to the key passed to the library playlist's track
             ' lookup.
             tmpTrack = itapp.LibraryPlaylist.Tracks.Item(trackdb(id))
-            If Not IsDBNull(tmpTrack) Then
+            If tmpTrack IsNot Nothing Then
                 resp = resp & "&songname=" & encode(tmpTrack.Name)
                 Dim tartist As String
                 tartist = ""
@@ -83,7 +83,7 @@ Partial Module itunes
                 Return resp
             End If
             tmpTrack = itapp.LibraryPlaylist.Tracks.Item(trackdb(id))
-            If Not IsDBNull(tmpTrack) Then
+            If tmpTrack IsNot Nothing Then
                 If nm = "name" Then
                     tmpTrack.Name = vl
                 ElseIf nm = "artist" Then
@@ -163,8 +163,8 @@ Partial Module itunes
                 lyrictext = tmpTrack.Lyrics
             End If
             resp = resp & "&sendstatus=success"
-            resp = resp & "&songname=" & sname
-            resp = resp & "&songartist=" & sartist
+            resp = resp & "&songname=" & encode(sname)
+            resp = resp & "&songartist=" & encode(sartist)
             resp = resp & "&lyrics=" & encode(lyrictext)
             Return resp
         End Function

@@ -209,7 +209,7 @@ Partial Module itunes
         Function turnShuffle(ByVal state As String) As String
             On Error Resume Next
 
-            If Not IsDBNull(itapp.CurrentPlaylist) Then
+            If itapp.CurrentPlaylist IsNot Nothing Then
                 ' Any state other than "on" turns shuffle off.
                 If state = "on" Then
                     itapp.CurrentPlaylist.Shuffle = True
@@ -225,7 +225,7 @@ Partial Module itunes
         Function turnRepeat(ByVal state As String) As String
             On Error Resume Next
 
-            If Not IsDBNull(itapp.CurrentPlaylist) Then
+            If itapp.CurrentPlaylist IsNot Nothing Then
                 ' Repeat codes are 1 for song, 2 for all and 0 for off, matching how
                 ' getCurrentInfo reads SongRepeat. Any other state string turns repeat off.
                 If state = "song" Then
@@ -261,7 +261,7 @@ Partial Module itunes
             Dim i As Integer = 0
             Dim nextSongFound As Boolean = False
 
-            If Not IsDBNull(itapp.CurrentTrack) Then
+            If itapp.CurrentTrack IsNot Nothing Then
                 info += "&song="
                 info += encode(itapp.CurrentTrack.Name)
                 Dim thisSong As String = itapp.CurrentTrack.Name

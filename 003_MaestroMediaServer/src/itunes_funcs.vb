@@ -226,7 +226,7 @@ Module itunes
                     searchartist = album(1)
                     thelist += "&listing" & x + 1 & "=" & encode(artist)
                     thelist += "&listing" & x + 1 & "_artist=" & encode(searchartist)
-                    thelist += "&listing" & x + 1 & "_type=" & encode(librarytype)
+                    thelist += "&listing" & x + 1 & "_type=" & encode(listtype)
                     If showimgs = True Then
                         thelist += "&listing" & x + 1 & "_image=" & encode(getAlbumImage(searchartist, artist))
                     End If

@@ -559,9 +559,10 @@ jump:
         Return result
     End Function
 
+    ' A client may set only the values its pages read; the other settings stay the server's own.
     Private Sub setServerValue(ByVal nm As String, ByVal vl As String)
         Try
-            My.Settings(nm) = vl
+            If nm = "minicolor" Then My.Settings(nm) = vl
         Catch ex As Exception
         End Try
     End Sub

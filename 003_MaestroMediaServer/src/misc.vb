@@ -131,8 +131,8 @@ Module misc
 	''' <summary>
 	''' Fits the image within 152 by 152 without keeping its aspect ratio. If both sides are over,
 	''' the result is a 152 square. If only one side is over, the other side shrinks by the same
-	''' number of pixels, so 100 x 200 becomes 48 x 152. Images already inside the box are re-saved
-	''' at their own size.
+	''' number of pixels, so 100 x 200 becomes 48 x 152, but never below one pixel, so 100 x 300
+	''' becomes 1 x 152. Images already inside the box are re-saved at their own size.
 	''' </summary>
 	Public Sub resizeCurrentImage(ByRef img As System.Drawing.Image, ByVal nm As String)
 		On Error Resume Next
@@ -145,12 +145,12 @@ Module misc
 				newwidth = 152
 				newheight = 152
 			Else
-				newwidth = img.Width - (img.Height - 152)
+				newwidth = Math.Max(1, img.Width - (img.Height - 152))
 				newheight = 152
 			End If
 		ElseIf img.Width > 152 Then
 			newwidth = 152
-			newheight = img.Height - (img.Width - 152)
+			newheight = Math.Max(1, img.Height - (img.Width - 152))
 		Else
 			newwidth = img.Width
 			newheight = img.Height
@@ -171,12 +171,12 @@ Module misc
 				newwidth = 65
 				newheight = 65
 			Else
-				newwidth = img.Width - (img.Height - 65)
+				newwidth = Math.Max(1, img.Width - (img.Height - 65))
 				newheight = 65
 			End If
 		ElseIf img.Width > 65 Then
 			newwidth = 65
-			newheight = img.Height - (img.Width - 65)
+			newheight = Math.Max(1, img.Height - (img.Width - 65))
 		Else
 			newwidth = img.Width
 			newheight = img.Height
@@ -199,12 +199,12 @@ Module misc
 				newwidth = 420
 				newheight = 420
 			Else
-				newwidth = img.Width - (img.Height - 420)
+				newwidth = Math.Max(1, img.Width - (img.Height - 420))
 				newheight = 420
 			End If
 		ElseIf img.Width > 420 Then
 			newwidth = 420
-			newheight = img.Height - (img.Width - 420)
+			newheight = Math.Max(1, img.Height - (img.Width - 420))
 		Else
 			If img.Width > img.Height Then
 				newwidth = 420
@@ -232,12 +232,12 @@ Module misc
 				newwidth = 120
 				newheight = 120
 			Else
-				newwidth = img.Width - (img.Height - 120)
+				newwidth = Math.Max(1, img.Width - (img.Height - 120))
 				newheight = 120
 			End If
 		ElseIf img.Width > 120 Then
 			newwidth = 120
-			newheight = img.Height - (img.Width - 120)
+			newheight = Math.Max(1, img.Height - (img.Width - 120))
 		Else
 			If img.Width > img.Height Then
 				newwidth = 120
@@ -264,12 +264,12 @@ Module misc
 				newwidth = 120
 				newheight = 120
 			Else
-				newwidth = img.Width - (img.Height - 120)
+				newwidth = Math.Max(1, img.Width - (img.Height - 120))
 				newheight = 120
 			End If
 		ElseIf img.Width > 120 Then
 			newwidth = 120
-			newheight = img.Height - (img.Width - 120)
+			newheight = Math.Max(1, img.Height - (img.Width - 120))
 		Else
 			newwidth = img.Width
 			newheight = img.Height
@@ -300,6 +300,7 @@ Module misc
 		Using e As Pen = New Pen(Color.White, 8)
 			g.DrawRectangle(e, New Rectangle(0, 0, oImg2.Width, oImg2.Height))
 		End Using
+		g.Dispose()
 
 		oImg2.Save(nm, System.Drawing.Imaging.ImageFormat.Jpeg)
 		oImg2.Dispose()

@@ -117,6 +117,7 @@ Partial Module wmp
 
             End If
 
+            Err.Clear()
             'Append songs to end of new playlist
             If spos = 1 Then
                 For c As Integer = 0 To tids.Length - 1
@@ -133,6 +134,12 @@ Partial Module wmp
                     plbuffer.appendItem(getSongById(tids(c)))
                 Next
             End If
+            ' A track that can't be had leaves the playlist as it was.
+            If Err.Number <> 0 Then
+                itapp.playlistCollection.remove(plbuffer)
+                If np Then itapp.controls.play()
+                Return "&sendstatus=failure"
+            End If
 
             ' Only an existing playlist goes through delete, recreate and copy. The temporary "__"
             ' playlist is removed afterwards.
@@ -148,6 +155,7 @@ Partial Module wmp
 
 
                     itapp.currentPlaylist = newpl
+                    found = False
                     For csong As Integer = 0 To itapp.currentPlaylist.count - 1
                         If itapp.currentPlaylist.Item(csong).getItemInfo("TrackingID") = nowplaying_id Then
                             'This playlist contains the current track
@@ -161,13 +169,13 @@ Partial Module wmp
                     Next
 
                     ' If the resumed track is missing from the new list, playback restarts at the
-                    ' matched index instead.
+                    ' matched index instead, or at the first track when the new list is shorter.
                     If found = False Then
 
                         If crossing_pos <= itapp.currentPlaylist.count - 1 Then
                             itapp.controls.playItem(itapp.currentPlaylist.Item(crossing_pos))
                         Else
-                            itapp.controls.playItem(itapp.currentPlaylist.Item(crossing_pos))
+                            itapp.controls.playItem(itapp.currentPlaylist.Item(0))
                         End If
 
 
@@ -186,8 +194,7 @@ Partial Module wmp
             Else
                 playlistart.Add(nm, getPlaylistArtwork(nm))
             End If
-            ' Success is reported whatever happened above, because On Error Resume Next skips any
-            ' failed step.
+            ' Once the new copy is built, success is reported.
             ret = ret & "&sendstatus=success"
             Return ret
 
@@ -311,8 +318,7 @@ Partial Module wmp
                     End Try
                 Next
             Catch
-                ret = ret & "&num=" & "0"
-
+                ' The num below then counts the tracks listed before the failure.
             End Try
             ret = ret & "&num=" & tnum
             If crs_trackfound Then
@@ -379,7 +385,7 @@ Partial Module wmp
                     If unsplit(2) = "nothing" Then unsplit(2) = ""
                     If unsplit(3) = "nothing" Then unsplit(3) = ""
 
-                    getPlaylistImages = getPlaylistImages & "&list" & tnum & "=" & pls_arr(ix)
+                    getPlaylistImages = getPlaylistImages & "&list" & tnum & "=" & encode(pls_arr(ix))
                     getPlaylistImages = getPlaylistImages & "&list" & tnum & "_image1" & "=" & encode(unsplit(0))
                     getPlaylistImages = getPlaylistImages & "&list" & tnum & "_image2" & "=" & encode(unsplit(1))
                     getPlaylistImages = getPlaylistImages & "&list" & tnum & "_image3" & "=" & encode(unsplit(2))

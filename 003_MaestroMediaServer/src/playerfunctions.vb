@@ -181,9 +181,9 @@ Partial Public Class playerfunctions
             ' library.
             tracknumb = a.Count
 
-            artistlist.Sort()
-            albumlist.Sort()
-            genrelist.Sort()
+            artistlist_all.Sort()
+            albumlist_all.Sort()
+            genrelist_all.Sort()
             artistlist_music.Sort()
             albumlist_music.Sort()
             genrelist_music.Sort()

@@ -35,7 +35,7 @@ Partial Class serverPort
         Me.entertext.BackColor = System.Drawing.Color.WhiteSmoke
         Me.entertext.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.entertext.Location = New System.Drawing.Point(73, 230)
-        Me.entertext.MaxLength = 4
+        Me.entertext.MaxLength = 5
         Me.entertext.Name = "entertext"
         Me.entertext.Size = New System.Drawing.Size(303, 24)
         Me.entertext.TabIndex = 0

@@ -34,10 +34,10 @@ Public Sub getServerName(ByVal ip As String, ByVal port As String, ByRef srv As 
             _ip = ip
             _port = port
             gs = New System.Threading.Thread(AddressOf _getServerName)
-            gs.Start()
             ' After 10000 ms timeoutTest reports "No Server Found" and aborts the worker if it is
-            ' still running.
+            ' still running. The timer is there before the worker starts, so the worker can stop it.
             rtimer = New Timer(rcallback, New Object, 10000, 10000)
+            gs.Start()
         Else
             server.setName("No Server Found")
         End If
@@ -66,13 +66,13 @@ Public Sub getServerNameInBackground(ByVal ip As String, ByVal port As String, B
             _ip = ip
             _port = port
             gs = New System.Threading.Thread(AddressOf _getServerNameInBackGround)
-            gs.Start()
             rtimer = New Timer(rcallback2, New Object, 10000, 10000)
+            gs.Start()
         Else
-            server.addName(_ip, _port, " ")
+            server.addName(ip, port, " ")
         End If
     Catch
-        server.addName(_ip, _port, " ")
+        server.addName(ip, port, " ")
         rtimer.Dispose()
         gs.Abort()
         Err.Clear()

@@ -16,7 +16,8 @@ Public Class servers
             Dim servenum As IEnumerator = My.Settings.servers.GetEnumerator
             While servenum.MoveNext
                 serv = servenum.Current
-                Dim servsplit() As String = Split(serv, ":")
+                ' A name keeps any colons it holds.
+                Dim servsplit() As String = Split(serv, ":", 3)
                 Dim issel As Boolean = True
                 ' An unchecked item means hidden, so the check state starts as the opposite of the
                 ' hservs flag.
@@ -32,7 +33,7 @@ Public Class servers
         For Each broadcastserver In broadcastlistener.servers
 
             serv = broadcastserver
-            Dim servsplit() As String = Split(serv, ":")
+            Dim servsplit() As String = Split(serv, ":", 3)
             Dim inmyserver As Boolean = False
             If My.Settings.servers.Count > 0 Then
                 Dim servenum As IEnumerator = My.Settings.servers.GetEnumerator
@@ -95,7 +96,7 @@ Public Class servers
             ' broadcast entry's display text.
             For Each s In broadcastlistener.servers
                 broadnme = s
-                Dim brankhams() As String = Split(broadnme, ":")
+                Dim brankhams() As String = Split(broadnme, ":", 3)
                 Dim newname As String = brankhams(0) & ":" & brankhams(1) & " - " & brankhams(2)
                 If newname = entry Then
                     inbroadcast = True
@@ -151,9 +152,9 @@ Public Class servers
 
     ''' <summary>
     ''' Rewrites the hservs flag of every listed item from the current check state, not only the
-    ''' changed item.
+    ''' changed item; also as the dialog closes, for a box ticked on the item already selected.
     ''' </summary>
-    Private Sub item_check(ByVal sender As Object, ByVal e As System.EventArgs) Handles serverlist.SelectedValueChanged
+    Private Sub item_check(ByVal sender As Object, ByVal e As System.EventArgs) Handles serverlist.SelectedValueChanged, Me.FormClosing
         On Error Resume Next
         If removing = False Then
             Dim alditem As String = ""
@@ -245,6 +246,7 @@ Public Class servers
         ElseIf oldip <> "" And oldport <> "" Then
             Dim serv As String = ""
             Dim exists As Boolean = False
+            Dim taken As Boolean = False
             Dim oldserv As String = ""
             Dim servenum As IEnumerator = My.Settings.servers.GetEnumerator
             While servenum.MoveNext
@@ -253,9 +255,12 @@ Public Class servers
                 If servsplit(0) = oldip And servsplit(1) = oldport Then
                     exists = True
                     oldserv = serv
+                ElseIf servsplit(0) = ip And servsplit(1) = port Then
+                    ' Another saved entry already has the new ip and port.
+                    taken = True
                 End If
             End While
-            If exists Then
+            If exists And Not taken Then
                 ' The old entry is removed before the new one is added, so editing leaves a single
                 ' entry even when the ip or port changes.
                 My.Settings.servers.Remove(oldserv)
@@ -274,6 +279,12 @@ Public Class servers
                     servers_Load(New System.Object, New System.EventArgs)
                 Catch
                 End Try
+            Else
+                ' A heard server has no saved entry to replace: the list comes back as it was.
+                serverlist.Items.Clear()
+                lcirc.Hide()
+                lcirc.SendToBack()
+                servers_Load(New System.Object, New System.EventArgs)
             End If
         Else
             serverlist.Items.Clear()

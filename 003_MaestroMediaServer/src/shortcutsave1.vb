@@ -5,9 +5,9 @@ Public Class shortcutsave1
     Dim btype As String = ""
     Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         btype = My.Settings.browsertype
-        ' Only the exact value "browser" selects Browser Window; any other stored value, empty
-        ' included, shows Full Screen.
-        If btype = "browser" Then
+        ' "browser", or no stored value (which OK saves as browser), selects Browser Window; any
+        ' other stored value shows Full Screen.
+        If btype = "browser" Or btype = "" Then
             pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
             pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         Else

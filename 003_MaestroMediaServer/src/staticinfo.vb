@@ -159,7 +159,7 @@ Module staticinfo
   Public Function readVar(ByVal key) ' you must use the readFile function BEFORE using this function. Readfile holds the variables in memory
     Dim v
     Dim val As Object = ""
-    If UBound(fileinfo) > 0 Then
+    If UBound(fileinfo) >= 0 Then
       For Each line As Object In fileinfo
         v = Split(line, "||||||||||")
         If IsArray(v) = True Then

@@ -10,7 +10,7 @@ Public Class wizard2
     Private Sub okbut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles okbut.Click
 
         Dim port As String = entertext.Text
-        ' The box caps input at 4 characters and does not check for digits; only an empty box
+        ' The box caps input at 5 characters and does not check for digits; only an empty box
         ' falls back to 8080.
         If port = "" Then
             port = "8080"

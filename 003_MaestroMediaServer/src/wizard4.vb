@@ -7,8 +7,9 @@ Public Class wizard4
 
     Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         btype = My.Settings.browsertype
-        ' Any setting other than "browser" shows Full Screen as selected.
-        If btype = "browser" Then
+        ' "browser", or no setting (which OK saves as browser), shows Browser Window as selected;
+        ' any other setting shows Full Screen.
+        If btype = "browser" Or btype = "" Then
             pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
             pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         Else

@@ -19,6 +19,10 @@ Public Class wizard5
     End Sub
 
     Private Sub okbut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles okbut.Click
+        ' With nothing selected the click is ignored and the dialog stays open.
+        If ipadds.SelectedItem Is Nothing Then
+            Return
+        End If
         MMS.wizardSave_Shortcut2(ipadds.SelectedItem.ToString)
         Me.Close()
     End Sub

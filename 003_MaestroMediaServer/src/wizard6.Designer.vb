@@ -19,7 +19,7 @@ Partial Class wizard6
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(fullscreenwarn))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(wizard6))
         Me.okbut = New System.Windows.Forms.PictureBox
         Me.cancelbut = New System.Windows.Forms.PictureBox
         Me.Label5 = New System.Windows.Forms.Label

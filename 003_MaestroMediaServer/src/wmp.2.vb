@@ -89,8 +89,8 @@ Partial Module wmp
             hasmusicvids = False
             hasmovies = False
             hastv = False
-            ' prevArtistName and prevAlbumName are not reset between the audio and video loops.
-            ' They only skip repeated adjacent work, and the Contains checks still dedupe.
+            ' prevArtistName and prevAlbumName only skip repeated adjacent work; they are reset
+            ' before the video loop, so its first item is never taken for the last audio one.
             coll = itapp.mediaCollection.getByAttribute("MediaType", "audio")
             track = coll.count
             For ind = 0 To coll.count - 1
@@ -217,6 +217,8 @@ Partial Module wmp
             Next
 
             coll = itapp.mediaCollection.getByAttribute("MediaType", "video")
+            prevArtistName = ""
+            prevAlbumName = ""
 
             For ind = 0 To coll.count - 1
                 Dim tmp_rtng, tmp_mtdt_rtng As Integer

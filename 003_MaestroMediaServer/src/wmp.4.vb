@@ -216,8 +216,7 @@ Partial Module wmp
 
                     temp &= "&listing" & x + 1 & "=" & misc.encode(tempalbum)
                     temp &= "&listing" & x + 1 & "_artist=" & misc.encode(tempartist)
-                    ' This uses the librarytype field as it stands, not getLibraryType().
-                    temp &= "&listing" & x + 1 & "_type=" & misc.encode(librarytype)
+                    temp &= "&listing" & x + 1 & "_type=" & misc.encode(getListingType(librarytype))
 
                     If (showimgs = True) Then
                         temp &= "&listing" & x + 1 & "_image=" & misc.encode(getAlbumImage(tempartist, tempalbum))

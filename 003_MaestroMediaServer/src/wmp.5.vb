@@ -80,7 +80,7 @@ Partial Module wmp
                         If LCase(onlyartist) = LCase(misc.addBackName(artist)) Then
                             onlyname = itpl.Item(t).name
                             onlytrackid = itpl.Item(t).getItemInfo("TrackingID")
-                            onlytracknum = itpl.Item(t).getItemInfo("WM/TrackNumber")
+                            onlytracknum = Val(itpl.Item(t).getItemInfo("WM/TrackNumber"))
                             onlylength = itpl.Item(t).duration
                             If onlytracknum > 0 Then
                                 sortedlist.Add(onlytracknum & "!@#$%^&*()" & onlyname & "!@#$%^&*()" & onlytrackid & "!@#$%^&*()" & onlylength)
@@ -93,7 +93,7 @@ Partial Module wmp
                         ElseIf LCase(onlyartist) = LCase(artist) Then
                             onlyname = itpl.Item(t).name
                             onlytrackid = itpl.Item(t).getItemInfo("TrackingID")
-                            onlytracknum = itpl.Item(t).getItemInfo("WM/TrackNumber")
+                            onlytracknum = Val(itpl.Item(t).getItemInfo("WM/TrackNumber"))
                             onlylength = itpl.Item(t).duration
                             If onlytracknum > 0 Then
                                 sortedlist.Add(onlytracknum & "!@#$%^&*()" & onlyname & "!@#$%^&*()" & onlytrackid & "!@#$%^&*()" & onlylength)
@@ -114,7 +114,7 @@ Partial Module wmp
                         If LCase(onlyalbum) = LCase(misc.addBackName(album)) Then
                             onlyname = itpl.Item(t).name
                             onlytrackid = itpl.Item(t).getItemInfo("TrackingID")
-                            onlytracknum = itpl.Item(t).getItemInfo("WM/TrackNumber")
+                            onlytracknum = Val(itpl.Item(t).getItemInfo("WM/TrackNumber"))
                             onlylength = itpl.Item(t).duration
                             If onlytracknum > 0 Then
                                 sortedlist.Add(onlytracknum & "!@#$%^&*()" & onlyname & "!@#$%^&*()" & onlytrackid & "!@#$%^&*()" & onlylength)
@@ -126,7 +126,7 @@ Partial Module wmp
                         If LCase(onlyalbum) = LCase(misc.addBackName(album)) Then
                             onlyname = itpl.Item(t).name
                             onlytrackid = itpl.Item(t).getItemInfo("TrackingID")
-                            onlytracknum = itpl.Item(t).getItemInfo("WM/TrackNumber")
+                            onlytracknum = Val(itpl.Item(t).getItemInfo("WM/TrackNumber"))
                             onlylength = itpl.Item(t).duration
                             If onlytracknum > 0 Then
                                 sortedlist.Add(onlytracknum & "!@#$%^&*()" & onlyname & "!@#$%^&*()" & onlytrackid & "!@#$%^&*()" & onlylength)
@@ -142,7 +142,7 @@ Partial Module wmp
                             If LCase(onlyalbum) = LCase(misc.addBackName(album)) Then
                                 onlyname = itpl.Item(t).name
                                 onlytrackid = itpl.Item(t).getItemInfo("TrackingID")
-                                onlytracknum = itpl.Item(t).getItemInfo("WM/TrackNumber")
+                                onlytracknum = Val(itpl.Item(t).getItemInfo("WM/TrackNumber"))
                                 onlylength = itpl.Item(t).duration
                                 If onlytracknum > 0 Then
                                     sortedlist.Add(onlytracknum & "!@#$%^&*()" & onlyname & "!@#$%^&*()" & onlytrackid & "!@#$%^&*()" & onlylength)
@@ -154,7 +154,7 @@ Partial Module wmp
                             If LCase(onlyalbum) = LCase(misc.addBackName(album)) Then
                                 onlyname = itpl.Item(t).name
                                 onlytrackid = itpl.Item(t).getItemInfo("TrackingID")
-                                onlytracknum = itpl.Item(t).getItemInfo("WM/TrackNumber")
+                                onlytracknum = Val(itpl.Item(t).getItemInfo("WM/TrackNumber"))
                                 onlylength = itpl.Item(t).duration
                                 If onlytracknum > 0 Then
                                     sortedlist.Add(onlytracknum & "!@#$%^&*()" & onlyname & "!@#$%^&*()" & onlytrackid & "!@#$%^&*()" & onlylength)
@@ -317,9 +317,8 @@ Partial Module wmp
                 For p = 0 To itpl.count - 1
                     ta = itpl.Item(p).getItemInfo("Artist")
                     tg = itpl.Item(p).getItemInfo("Genre")
-                    ' Only the unCropName form of the artist is compared here, whichever lookup
-                    ' found the tracks.
-                    If LCase(ta) = LCase(misc.unCropName(at)) Then
+                    ' Any of the three forms the lookups above try is the artist.
+                    If LCase(ta) = LCase(misc.unCropName(at)) Or LCase(ta) = LCase(misc.addBackName(at)) Or LCase(ta) = LCase(at) Then
                         If LCase(tg) = LCase(gnr) Then
                             tn = itpl.Item(p).name
                             ti = itpl.Item(p).getItemInfo("TrackingID")

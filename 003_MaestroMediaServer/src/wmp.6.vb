@@ -39,6 +39,8 @@ Partial Module wmp
 
             For i As Integer = 0 To (plist.count - 1)
 
+                art4 = ""
+                alb = ""
                 art4 = getArtist(plist.Item(i))
                 alb = plist.Item(i).getItemInfo("Album")
 

@@ -252,9 +252,8 @@ Partial Module wmp
                 Return result
             End If
             Dim song As WMPLib.IWMPMedia = getSongById(id)
-            ' IsDBNull is true only for DBNull, so only that value reaches the branch of empty
-            ' fields.
-            If (IsDBNull(song) = False) Then
+            ' An id that matches no track gets the branch of empty fields.
+            If song IsNot Nothing Then
                 result &= "&songname=" & encode(song.name)
                 Dim art As String = ""
                 art = getArtist(song)

@@ -25,7 +25,7 @@ Partial Module wmp
 
             song = getSongById(id)
 
-            If Not IsDBNull(song) Then
+            If song IsNot Nothing Then
 
                 If nm = "name" Then
                     song.name = vl
@@ -103,9 +103,8 @@ Partial Module wmp
             End If
 
             msg &= "&sendstatus=success"
-            msg &= "&songname=" & sn
-            msg &= "&songartist=" & sa
-            ' Only the lyrics go through misc.encode; the name and artist are appended as read.
+            msg &= "&songname=" & misc.encode(sn)
+            msg &= "&songartist=" & misc.encode(sa)
             msg &= "&lyrics=" + misc.encode(sl)
 
             Return msg

@@ -11,9 +11,8 @@ Partial Module wmp
         ''' queues and plays the matches instead.
         ''' </summary>
         Public Function runSpotlight(ByVal spl As String, ByVal imgs As Boolean, ByVal play As Boolean) As String
-            ' Any failing statement is skipped rather than raised. A malformed filter line or a
-            ' track that can't be found gives a shorter or empty result instead of an exception,
-            ' and the reply is still returned.
+            ' A failing statement is not raised: inside the SyncLock it ends the search there, and
+            ' the reply built so far is returned.
             On Error Resume Next
             ' Process the result and return the results here . . .
 
@@ -62,12 +61,12 @@ Partial Module wmp
                         ' Fields are: 0 = "3" for a negated condition, 1 = field code (1 rating, 2
                         ' genre, 3 year, 4 tempo, 5 artist, 6 album, 7 title), 2 = operator or
                         ' value, 3 = operand.
-                        Dim splitd() As String = Split(tmpline, ":::::")
+                        ' A line without its operand reads it as empty.
+                        Dim splitd() As String = Split(tmpline & ":::::", ":::::")
 
-                        ' An empty ds means the condition is applied to the whole library. This
-                        ' also happens when an earlier condition in the same group matched
-                        ' nothing, so the next condition starts again from every track.
-                        If ds.Count < 1 Then
+                        ' The first condition of a group is applied to the whole library; each
+                        ' later one narrows what is left, even when nothing is left.
+                        If x = 0 Then
 
                             'rating, genre, year, cplaycount
                             If splitd(1) = "1" Then
@@ -89,7 +88,7 @@ Partial Module wmp
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value >= 1 Then
+                                            If Val(udtStream.Value) >= 1 Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -100,7 +99,7 @@ Partial Module wmp
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value >= 2 Then
+                                            If Val(udtStream.Value) >= 2 Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -110,7 +109,7 @@ Partial Module wmp
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value >= 3 Then
+                                            If Val(udtStream.Value) >= 3 Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -120,7 +119,7 @@ Partial Module wmp
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value >= 4 Then
+                                            If Val(udtStream.Value) >= 4 Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -130,7 +129,7 @@ Partial Module wmp
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value >= 5 Then
+                                            If Val(udtStream.Value) >= 5 Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -156,10 +155,10 @@ Partial Module wmp
                                 Next
                             ElseIf splitd(1) = "3" Then
                                 'YEAR
-                                splitd(3) = Int(splitd(3)) 'just in case
+                                splitd(3) = Int(Val(splitd(3))) 'just in case
                                 ' The Int above drops any fraction from the bound, so "1999.9"
                                 ' becomes 1999. The comparisons below are late bound between the
-                                ' stored value and that string.
+                                ' stored value and that number (0 for an empty bound).
                                 Dim objStream As Object
                                 For Each objStream In spot_yr
                                     Dim udtStream As DictionaryEntry = objStream
@@ -170,21 +169,21 @@ Partial Module wmp
                                     If splitd(0) = "3" Then 'not 
                                         If splitd(2) = "1" Then 'before
                                             'before means after it is notted
-                                            If udtStream.Value > splitd(3) Then
+                                            If udtStream.Value > Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value < splitd(3) Then
+                                            If udtStream.Value < Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
                                     Else
                                         If splitd(2) = "1" Then 'before
-                                            If udtStream.Value <= splitd(3) Then
+                                            If udtStream.Value <= Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else 'after
-                                            If udtStream.Value >= splitd(3) Then
+                                            If udtStream.Value >= Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -192,7 +191,7 @@ Partial Module wmp
                                 Next
                             ElseIf splitd(1) = "4" Then
                                 'BPM
-                                splitd(3) = Int(splitd(3)) 'just in case
+                                splitd(3) = Int(Val(splitd(3))) 'just in case
                                 Dim objStream As Object
                                 For Each objStream In spot_bpm
                                     Dim udtStream As DictionaryEntry = objStream
@@ -203,21 +202,21 @@ Partial Module wmp
                                     If splitd(0) = "3" Then 'not 
                                         If splitd(2) = "1" Then 'before
                                             'before means after it is notted
-                                            If udtStream.Value < splitd(3) Then
+                                            If udtStream.Value < Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value > splitd(3) Then
+                                            If udtStream.Value > Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
                                     Else
                                         If splitd(2) = "1" Then 'before
-                                            If udtStream.Value > splitd(3) Then
+                                            If udtStream.Value > Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else 'after
-                                            If udtStream.Value < splitd(3) Then
+                                            If udtStream.Value < Val(splitd(3)) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -303,7 +302,7 @@ Partial Module wmp
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_rtng.Item(ids.Item(j)) >= 1 Then
+                                            If Val(spot_rtng.Item(ids.Item(j))) >= 1 Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -313,7 +312,7 @@ Partial Module wmp
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_rtng.Item(ids.Item(j)) >= 2 Then
+                                            If Val(spot_rtng.Item(ids.Item(j))) >= 2 Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -323,7 +322,7 @@ Partial Module wmp
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_rtng.Item(ids.Item(j)) >= 3 Then
+                                            If Val(spot_rtng.Item(ids.Item(j))) >= 3 Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -333,7 +332,7 @@ Partial Module wmp
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_rtng.Item(ids.Item(j)) >= 4 Then
+                                            If Val(spot_rtng.Item(ids.Item(j))) >= 4 Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -343,7 +342,7 @@ Partial Module wmp
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_rtng.Item(ids.Item(j)) >= 5 Then
+                                            If Val(spot_rtng.Item(ids.Item(j))) >= 5 Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -370,21 +369,21 @@ Partial Module wmp
                                     ' with before keeps 1999 but not 2000.
                                     If splitd(0) = "3" Then 'not
                                         If splitd(2) = "1" Then 'before
-                                            If spot_yr.Item(ids.Item(j)) > splitd(3) Then
+                                            If spot_yr.Item(ids.Item(j)) > Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_yr.Item(ids.Item(j)) < splitd(3) Then
+                                            If spot_yr.Item(ids.Item(j)) < Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
                                     Else
                                         If splitd(2) = "1" Then 'before
-                                            If spot_yr.Item(ids.Item(j)) <= splitd(3) Then
+                                            If spot_yr.Item(ids.Item(j)) <= Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else 'after
-                                            If spot_yr.Item(ids.Item(j)) >= splitd(3) Then
+                                            If spot_yr.Item(ids.Item(j)) >= Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -398,21 +397,21 @@ Partial Module wmp
                                     ' values are dropped.
                                     If splitd(0) = "3" Then 'not
                                         If splitd(2) = "1" Then 'before
-                                            If spot_bpm.Item(ids.Item(j)) < splitd(3) Then
+                                            If spot_bpm.Item(ids.Item(j)) < Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else
-                                            If spot_bpm.Item(ids.Item(j)) > splitd(3) Then
+                                            If spot_bpm.Item(ids.Item(j)) > Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
                                     Else
                                         If splitd(2) = "1" Then 'before
-                                            If spot_bpm.Item(ids.Item(j)) > splitd(3) Then
+                                            If spot_bpm.Item(ids.Item(j)) > Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         Else 'after
-                                            If spot_bpm.Item(ids.Item(j)) < splitd(3) Then
+                                            If spot_bpm.Item(ids.Item(j)) < Val(splitd(3)) Then
                                                 ds.Add(ids.Item(j))
                                             End If
                                         End If
@@ -497,11 +496,11 @@ Partial Module wmp
                             End If
                         End If
                     Next
-                    ' ds is not reset between groups. A later group's first condition narrows the
-                    ' previous group's result unless that result was empty.
+                    ' ds is emptied after each group, so the next group starts from the library.
                     For x = 0 To ds.Count - 1
                         secondpass.Add(ds.Item(x))
                     Next
+                    ds.Clear()
                 Next
 
                 ' x is reused from here as the count of tracks actually found.
@@ -510,13 +509,13 @@ Partial Module wmp
                 If play = False Then
                     For i = 0 To secondpass.Count - 1
                         If secondpass.Item(i) <> "" Then
-                            Dim anitem As IWMPMedia
+                            Dim anitem As IWMPMedia = Nothing
                             Dim artist As String = ""
                             Dim album As String = ""
                             ' Only the first item carrying this TrackingID is used. Ids that no
                             ' longer resolve are skipped and not counted.
-                            anitem = itapp.mediaCollection.getByAttribute("TrackingID", secondpass.Item(i))(0)
-                            If IsDBNull(anitem) = False Then
+                            anitem = getSongById(secondpass.Item(i))
+                            If anitem IsNot Nothing Then
                                 artist = getArtist(anitem)
                                 album = anitem.getItemInfo("Album")
                                 ' Packing title first means the Sort below orders listings by
@@ -566,11 +565,9 @@ Partial Module wmp
                     Dim mypl3 As IWMPPlaylist = getPlaylist(HSPI.nowplaying_playlist_name)
                     For i = 0 To secondpass.Count - 1
                         If secondpass.Item(i) <> "" Then
-                            ' Ids are resolved through getSongById here, while the listing path
-                            ' uses the collection directly. Ids the listing path skips still reach
-                            ' appendItem.
+                            ' Ids that no longer resolve are skipped, as in the listing.
                             Dim anitem As IWMPMedia = getSongById(secondpass.Item(i))
-                            mypl3.appendItem(anitem)
+                            If anitem IsNot Nothing Then mypl3.appendItem(anitem)
                         End If
                     Next
                     ' Playback starts after every match is queued. An empty result still calls

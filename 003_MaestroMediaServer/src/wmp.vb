@@ -9,7 +9,7 @@ Partial Module wmp
 
         ''''''' API ''''''
         Public Function setRating(ByVal sngid As String, ByVal rt As String) As String
-            ' Errors are skipped, so the reply always reports success.
+            ' Errors are skipped; an id that matches no track reports failure.
             On Error Resume Next
 
             Dim retdata As String = ""
@@ -33,6 +33,7 @@ Partial Module wmp
             End If
 
             Dim song As IWMPMedia = getSongById(sngid)
+            If song Is Nothing Then Return "&sendstatus=failure"
 
             song.setItemInfo("UserRating", rtng.ToString)
             ' The cache keeps the star value as given, not the 0-99 value written to the player.
@@ -51,6 +52,7 @@ Partial Module wmp
         ''' <returns>Page data</returns>
         Public Function setPlayerPosition(ByVal ps As String) As String
             On Error Resume Next
+            If Not IsNumeric(ps) Then Return "&sendstatus=failure"
 
             ' currentPosition is in seconds.
             itapp.controls.currentPosition = CDbl(ps)

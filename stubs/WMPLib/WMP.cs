@@ -174,7 +174,12 @@ namespace WMPLib
 		public int count { get { return Items.Count; } }
 		public string name { get; set; }
 		public IWMPMedia this[int lIndex] { get { return Items[lIndex]; } }
-		public void appendItem(IWMPMedia pIWMPMedia) { Items.Add(pIWMPMedia); }
+		public void appendItem(IWMPMedia pIWMPMedia)
+		{
+			// As the player does, a missing media is refused.
+			if (pIWMPMedia == null) throw new ArgumentNullException("pIWMPMedia");
+			Items.Add(pIWMPMedia);
+		}
 		public void insertItem(int lIndex, IWMPMedia pIWMPMedia) { Items.Insert(lIndex, pIWMPMedia); }
 		public void clear() { Items.Clear(); }
 	}
