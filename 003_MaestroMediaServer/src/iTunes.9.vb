@@ -143,19 +143,19 @@ Partial Public Class playerfunctions
                         Next
                     ElseIf crt(1) = "3" Then 'Year
                         ' Int truncates the operand, so "1999.9" becomes "1999". It is stored back
-                        ' as a string because crt is a String array, and the comparisons below are
-                        ' late-bound, against Val of it (0 for an empty operand). The narrowing
-                        ' branch further down uses crt(3) without this truncation.
-                        crt(3) = Int(crt(3))
+                        ' as a string because crt is a String array (0 for an empty operand), and the
+                        ' comparisons below are late-bound. The narrowing branch further down uses
+                        ' crt(3) without this truncation, through Val.
+                        crt(3) = Int(Val(crt(3)))
                         Dim mydic As DictionaryEntry
                         For Each mydic In spot_yr
                             If crt(0) = "3" Then 'Not
                                 If crt(2) = "1" Then
-                                    If mydic.Value > Val(crt(3)) Then
+                                    If mydic.Value > crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value < Val(crt(3)) Then
+                                    If mydic.Value < crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
@@ -164,27 +164,27 @@ Partial Public Class playerfunctions
                                 ' operator keeps years from crt(3) on. Inverted, they keep
                                 ' strictly later and strictly earlier years respectively.
                                 If crt(2) = "1" Then 'Is after or equal to...
-                                    If mydic.Value <= Val(crt(3)) Then
+                                    If mydic.Value <= crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value >= Val(crt(3)) Then
+                                    If mydic.Value >= crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
                             End If
                         Next
                     ElseIf crt(1) = "4" Then  'BPM
-                        crt(3) = Int(crt(3))
+                        crt(3) = Int(Val(crt(3)))
                         Dim mydic As DictionaryEntry
                         For Each mydic In spot_bpm
                             If crt(0) = "3" Then 'Not
                                 If crt(2) = "1" Then
-                                    If mydic.Value < Val(crt(3)) Then
+                                    If mydic.Value < crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value > Val(crt(3)) Then
+                                    If mydic.Value > crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If
@@ -193,11 +193,11 @@ Partial Public Class playerfunctions
                                 ' tempos below it. A track exactly at crt(3) is dropped by every
                                 ' BPM test, inverted or not.
                                 If crt(2) = "1" Then 'Less Than
-                                    If mydic.Value > Val(crt(3)) Then
+                                    If mydic.Value > crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 Else
-                                    If mydic.Value < Val(crt(3)) Then
+                                    If mydic.Value < crt(3) Then
                                         cats.Add(mydic.Key)
                                     End If
                                 End If

@@ -169,21 +169,21 @@ Partial Module wmp
                                     If splitd(0) = "3" Then 'not 
                                         If splitd(2) = "1" Then 'before
                                             'before means after it is notted
-                                            If udtStream.Value > Val(splitd(3)) Then
+                                            If udtStream.Value > splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value < Val(splitd(3)) Then
+                                            If udtStream.Value < splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
                                     Else
                                         If splitd(2) = "1" Then 'before
-                                            If udtStream.Value <= Val(splitd(3)) Then
+                                            If udtStream.Value <= splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else 'after
-                                            If udtStream.Value >= Val(splitd(3)) Then
+                                            If udtStream.Value >= splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
@@ -202,21 +202,21 @@ Partial Module wmp
                                     If splitd(0) = "3" Then 'not 
                                         If splitd(2) = "1" Then 'before
                                             'before means after it is notted
-                                            If udtStream.Value < Val(splitd(3)) Then
+                                            If udtStream.Value < splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else
-                                            If udtStream.Value > Val(splitd(3)) Then
+                                            If udtStream.Value > splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
                                     Else
                                         If splitd(2) = "1" Then 'before
-                                            If udtStream.Value > Val(splitd(3)) Then
+                                            If udtStream.Value > splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         Else 'after
-                                            If udtStream.Value < Val(splitd(3)) Then
+                                            If udtStream.Value < splitd(3) Then
                                                 ds.Add(udtStream.Key)
                                             End If
                                         End If
