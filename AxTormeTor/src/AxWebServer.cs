@@ -455,14 +455,12 @@ namespace AxTormeTor
 			// Positional, so the order must match IWebServer.Start: localPort, localSecurePort,
 			// localAddress, localSecureAddress, backlog, secureBacklog.
 			object[] args = new object[6] { 80, 443, "", "", 0, 0 };
-			System.Type T = typeof(TormeTor.IWebServer);
-			System.Reflection.MethodInfo mi;
 			// Looked up by name only. An added overload named Start on IWebServer would make this
 			// lookup ambiguous and throw.
-			mi = T.GetMethod("Start");
+			System.Reflection.MethodInfo start = typeof(TormeTor.IWebServer).GetMethod("Start");
 			// Unlike the direct call in the other overload, an error from the control arrives here
 			// wrapped in TargetInvocationException.
-			mi.Invoke(ocx, args);
+			start.Invoke(ocx, args);
 		}
 
 		/// <summary>
@@ -516,14 +514,12 @@ namespace AxTormeTor
 			// The first slot is the by-ref result. Reflection writes the control's output back
 			// into this array, not into the caller's variable.
 			object[] args = new object[5] { result, send, receive, "", "" };
-			System.Type T = typeof(TormeTor.IWebServer);
-			System.Reflection.MethodInfo mi;
-			mi = T.GetMethod("Trace");
+			System.Reflection.MethodInfo trace = typeof(TormeTor.IWebServer).GetMethod("Trace");
 			// As with Start, control errors surface wrapped in TargetInvocationException.
-			mi.Invoke(ocx, args);
+			trace.Invoke(ocx, args);
 			// Copies the value written back by the control into the caller's ref argument. Without
 			// this line, result would keep its input value.
-			result = ((System.Object)args[0]);
+			result = args[0];
 		}
 
 		/// <summary>
