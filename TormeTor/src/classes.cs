@@ -60,11 +60,11 @@ namespace TormeTor
         /// handled and an unhandled one must return quietly instead of throwing back into the
         /// component.
         /// </summary>
-        public void Error(Session pSession, ErrorConstants sender, string ErrorString)
+        public void Error(Session pSession, ErrorConstants Number, string Description)
         {
             if (this.m_ErrorDelegate != null)
             {
-                this.m_ErrorDelegate.Invoke(pSession, sender, ErrorString);
+                this.m_ErrorDelegate.Invoke(pSession, Number, Description);
             }
         }
 
@@ -104,11 +104,11 @@ namespace TormeTor
         /// Unlike the per-verb callbacks, this one passes a leading string before the session,
         /// request and response.
         /// </summary>
-        public void Request(string sender, Session pSession, Request pRequest, Response pResponse)
+        public void Request(string Method, Session pSession, Request pRequest, Response pResponse)
         {
             if (this.m_RequestDelegate != null)
             {
-                this.m_RequestDelegate.Invoke(sender, pSession, pRequest, pResponse);
+                this.m_RequestDelegate.Invoke(Method, pSession, pRequest, pResponse);
             }
         }
 
@@ -129,14 +129,14 @@ namespace TormeTor
         }
 
         /// <summary>
-        /// Only the delegate can change bAccept; with no handler attached, bAccept goes back to the
+        /// Only the delegate can change bValid; with no handler attached, bValid goes back to the
         /// component exactly as it came in.
         /// </summary>
-        public void Authenticate(Certificate pServerCertificate, bool bVerified, bool bRevoked, bool bFatalAlert, ref bool bAccept)
+        public void Authenticate(Certificate pRemoteCertificate, bool bTrustedRoot, bool bValidDate, bool bValidSignature, ref bool bValid)
         {
             if (this.m_AuthenticateDelegate != null)
             {
-                this.m_AuthenticateDelegate.Invoke(pServerCertificate, bVerified, bRevoked, bFatalAlert, ref bAccept);
+                this.m_AuthenticateDelegate.Invoke(pRemoteCertificate, bTrustedRoot, bValidDate, bValidSignature, ref bValid);
             }
         }
     }

@@ -40,7 +40,7 @@ namespace TormeTor
             // If this lookup throws, m_ConnectionPoint stays null and the next add calls Init
             // again.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref guid, out pICP);
-            this.m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pICP;
+            this.m_ConnectionPoint = pICP;
             // A fresh list comes with every Init, because the earlier list was set to null when
             // the last handler was removed.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -65,7 +65,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 // Advise runs before the helper is stored. If it throws, the helper never enters
                 // the list and there is no cookie to unadvise later.
@@ -150,7 +150,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -213,7 +213,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -276,7 +276,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -339,7 +339,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -402,7 +402,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -465,7 +465,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -528,7 +528,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
@@ -591,7 +591,7 @@ namespace TormeTor
                 }
                 
                 _IWebServerEvents_SinkHelper helper = new _IWebServerEvents_SinkHelper();
-                int adviseCookie = new int();
+                int adviseCookie;
                 
                 this.m_ConnectionPoint.Advise(helper,out adviseCookie);
                 helper.m_dwCookie = adviseCookie;
