@@ -191,7 +191,7 @@ namespace AxDartCertificate
                 }
                 // The value is passed to the control unchanged; the index is zero-based, and how
                 // out-of-range values are handled is up to the control.
-                this.ocx.SelectedIndex = ((int)(value));
+                this.ocx.SelectedIndex = value;
             }
         }
 
@@ -517,15 +517,13 @@ namespace AxDartCertificate
             object[] paramsArray = new object[2];
             paramsArray[0] = certFileName;
             paramsArray[1] = "";
-            object[] temp0 = paramsArray;
-            Type temp1 = typeof(ICertificateList);
             // Looks up Load by name on ICertificateList at run time; if the interface ever exposes
             // more than one method named Load, this lookup throws AmbiguousMatchException.
-            MethodInfo temp2 = temp1.GetMethod("Load");
+            MethodInfo load = typeof(ICertificateList).GetMethod("Load");
             // Invoke wraps any exception raised by the control in a TargetInvocationException,
             // unlike the two-argument overload, which lets the control's exception reach the
             // caller directly.
-            temp2.Invoke(this.ocx, temp0);
+            load.Invoke(this.ocx, paramsArray);
         }
 
         /// <summary>Loads the certificates list from file.</summary>
