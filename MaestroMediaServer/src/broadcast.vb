@@ -11,8 +11,7 @@ Public Class broadcast
     Public Shared Sub startcast()
 
         On Error Resume Next
-        Dim boo As Boolean = My.Settings.bcast
-        If boo = False Then Exit Sub
+        If My.Settings.bcast = False Then Exit Sub
         stopcast()
         ' Announces this server every five seconds.
         th = New System.Windows.Forms.Timer()
@@ -100,9 +99,7 @@ Public Class broadcast
 
         Get
 
-            Dim boo As Boolean = My.Settings.bcast
-
-            Return boo
+            Return My.Settings.bcast
 
         End Get
 

@@ -50,10 +50,10 @@ Public Class broadcastlistener
 
         If gotit = False Then
             servers.Add(serverstr)
-            Dim washa As Integer = 0
+            Dim hidden As Integer = 0
 
-            If My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = 1 Then washa = 1
-            My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = washa
+            If My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = 1 Then hidden = 1
+            My.Settings.hservs.Item(ss(0) & ":" & ss(1)) = hidden
         End If
     End Sub
     Shared Function parseServer(ByVal msg As String) As String

@@ -481,16 +481,16 @@ tempplaylist.Tracks(a).Name
             Dim art As String
             Dim alb As String
 
-            Dim tracg As iTunesLib.IITTrack = itapp.LibraryPlaylist.Tracks.Item(CType(trackdb.Item(trackid), Integer))
+            Dim track As iTunesLib.IITTrack = itapp.LibraryPlaylist.Tracks.Item(CType(trackdb.Item(trackid), Integer))
             ' AlbumArtist is read from this IITFileOrCDTrack reference to the same track.
-            Dim tracg2 As iTunesLib.IITFileOrCDTrack = tracg
-            art = tracg2.Artist
-            If art = "" Then art = tracg2.AlbumArtist
-            alb = tracg.Album
+            Dim filetrack As iTunesLib.IITFileOrCDTrack = track
+            art = filetrack.Artist
+            If art = "" Then art = filetrack.AlbumArtist
+            alb = track.Album
             ' A track without an album uses its own name as the album, so it gets its own cache
             ' file.
             If alb = "" Then
-                alb = tracg.Name
+                alb = track.Name
             End If
 
             Dim imagepath As String
@@ -529,11 +529,11 @@ tempplaylist.Tracks(a).Name
 
             Dim looptime As Integer = 0
 
-            Dim tracg As iTunesLib.IITTrack = itapp.LibraryPlaylist.Tracks.Item(CType(trackdb.Item(trackid), Integer))
-            Dim tracg2 As iTunesLib.IITFileOrCDTrack = tracg
-            art = tracg2.Artist
-            If art = "" Then art = tracg2.AlbumArtist
-            alb = tracg.Album
+            Dim track As iTunesLib.IITTrack = itapp.LibraryPlaylist.Tracks.Item(CType(trackdb.Item(trackid), Integer))
+            Dim filetrack As iTunesLib.IITFileOrCDTrack = track
+            art = filetrack.Artist
+            If art = "" Then art = filetrack.AlbumArtist
+            alb = track.Album
 
             t = getBaseImage(art, alb, trackid, "center", imagepath, imageurl, True)
 

@@ -19,7 +19,7 @@ Partial Module itunes
             Dim listcount As Integer
             Dim sortlist As New List(Of String)
             Dim trackcount As Integer = 0
-            Dim fart As String = ""
+            Dim trackartist As String = ""
             Dim talb As String = ""
             Dim thisname As String = ""
             Dim thisid As String = ""
@@ -39,8 +39,8 @@ Partial Module itunes
                 For i As Integer = 1 To tlist.Count
                     If isWantedType(tlist.Item(i).TrackDatabaseID, libtype) = True Then
                         Dim thistrack As iTunesLib.IITFileOrCDTrack = tlist.Item(i)
-                        fart = thistrack.Artist
-                        If LCase(misc.addBackName(fart)) = LCase(misc.addBackName(artist)) Then
+                        trackartist = thistrack.Artist
+                        If LCase(misc.addBackName(trackartist)) = LCase(misc.addBackName(artist)) Then
                             thisname = tlist.Item(i).Name
                             thisid = tlist.Item(i).TrackDatabaseID
                             tlength = tlist.Item(i).Duration
@@ -54,9 +54,9 @@ Partial Module itunes
                 If tlist.Count > 0 Then
                     For i As Integer = 1 To tlist.Count
                         talb = tlist.Item(i).Album
-                        fart = tlist.Item(i).Artist
+                        trackartist = tlist.Item(i).Artist
                         If LCase(talb) = LCase(misc.addBackName(album)) Then
-                            If LCase(fart) = LCase(misc.addBackName(artist)) Then
+                            If LCase(trackartist) = LCase(misc.addBackName(artist)) Then
                                 Dim thistrack As iTunesLib.IITFileOrCDTrack = tlist.Item(i)
                                 ' Replaces the requested artist with the album artist of the first
                                 ' track matching both album and artist; the loop below filters on
@@ -73,9 +73,9 @@ Partial Module itunes
 
                         talb = tlist.Item(i).Album
                         Dim thistrack As iTunesLib.IITFileOrCDTrack = tlist.Item(i)
-                        fart = thistrack.AlbumArtist
+                        trackartist = thistrack.AlbumArtist
                         If LCase(misc.addBackName(talb)) = LCase(misc.addBackName(album)) Then
-                            If LCase(misc.addBackName(fart)) = LCase(misc.addBackName(artist)) Then
+                            If LCase(misc.addBackName(trackartist)) = LCase(misc.addBackName(artist)) Then
                                 thisname = tlist.Item(i).Name
                                 thisid = tlist.Item(i).TrackDatabaseID
                                 tlength = tlist.Item(i).Duration
@@ -99,9 +99,9 @@ Partial Module itunes
                 For i As Integer = 1 To tlist.Count
                     If isWantedType(tlist.Item(i).TrackDatabaseID, libtype) = True Then
                         Dim thistrack As iTunesLib.IITFileOrCDTrack = tlist.Item(i)
-                        fart = thistrack.Artist
+                        trackartist = thistrack.Artist
                         talb = tlist.Item(i).Album
-                        If LCase(misc.unCropName(fart)) = LCase(misc.unCropName(artist)) Then
+                        If LCase(misc.unCropName(trackartist)) = LCase(misc.unCropName(artist)) Then
                             If LCase(misc.unCropName(talb)) = LCase(misc.unCropName(album)) Then
                                 thisname = tlist.Item(i).Name
                                 thisid = tlist.Item(i).TrackDatabaseID
@@ -116,9 +116,9 @@ Partial Module itunes
                         Else
                             ' A track whose Artist does not match is tried again by its
                             ' AlbumArtist, with the same album test.
-                            fart = thistrack.AlbumArtist
+                            trackartist = thistrack.AlbumArtist
 
-                            If LCase(misc.unCropName(fart)) = LCase(misc.unCropName(artist)) Then
+                            If LCase(misc.unCropName(trackartist)) = LCase(misc.unCropName(artist)) Then
                                 If LCase(misc.unCropName(talb)) = LCase(misc.unCropName(album)) Then
                                     thisname = tlist.Item(i).Name
                                     thisid = tlist.Item(i).TrackDatabaseID
@@ -278,7 +278,7 @@ Partial Module itunes
             Dim sortlist As New List(Of String)
             Dim listcount As Integer
             Dim trackcount As Integer = 0
-            Dim fart As String = ""
+            Dim trackartist As String = ""
             Dim tgen As String = ""
             Dim thisname As String = ""
             Dim thisid As String = ""
@@ -312,13 +312,13 @@ Partial Module itunes
                 For i As Integer = 1 To searchlist.Count
                     If isWantedType(searchlist.Item(i).TrackDatabaseID, libtype) = True Then
                         Dim thistrack As iTunesLib.IITFileOrCDTrack = searchlist.Item(i)
-                        fart = thistrack.Artist
+                        trackartist = thistrack.Artist
                         ' A track with an empty Artist is matched by its AlbumArtist.
-                        If fart = "" Then
-                            fart = thistrack.AlbumArtist
+                        If trackartist = "" Then
+                            trackartist = thistrack.AlbumArtist
                         End If
                         tgen = searchlist.Item(i).Genre
-                        If LCase(misc.unCropName(fart)) = LCase(misc.unCropName(at)) Then
+                        If LCase(misc.unCropName(trackartist)) = LCase(misc.unCropName(at)) Then
                             If LCase(tgen) = LCase(gnr) Then
                                 thisname = searchlist.Item(i).Name
                                 thisid = searchlist.Item(i).TrackDatabaseID
@@ -336,9 +336,9 @@ Partial Module itunes
 
                     For i As Integer = 1 To searchlist.Count
                         If isWantedType(searchlist.Item(i).TrackDatabaseID, "movie") = True Then
-                            fart = searchlist.Item(i).Name
+                            trackartist = searchlist.Item(i).Name
                             tgen = searchlist.Item(i).Genre
-                            If LCase(misc.unCropName(fart)) = LCase(misc.unCropName(at)) Then
+                            If LCase(misc.unCropName(trackartist)) = LCase(misc.unCropName(at)) Then
                                 If LCase(tgen) = LCase(gnr) Then
                                     thisname = searchlist.Item(i).Name
                                     thisid = searchlist.Item(i).TrackDatabaseID

@@ -75,7 +75,7 @@ Partial Module itunes
         Public spot_yr As Hashtable
         Public spot_bpm As Hashtable
 
-        Sub converFile()
+        Sub convertFile()
 
         End Sub
 

@@ -128,7 +128,7 @@ Public Class maestro_webserver
                 If madeIT = False Then
                     Dim uagent As String = r.Header.Find(TormeTor.HttpLabelConstants.httpUserAgent)
                     If uagent.Contains("PSP") Then
-                        Dim okygo As Boolean = setSelections("mini", "6", e)
+                        Call setSelections("mini", "6", e)
                         Dim f As String = "/"
                         f = getSelectedPage("mini", "6")
                         Call returnFile(f, sResp)
@@ -154,7 +154,7 @@ Public Class maestro_webserver
                 GoTo jump
             End If
             If r.FileName = "/config" Then
-                Dim okygo As Boolean = setSelections(sVals("show"), sVals("flash"), e)
+                Call setSelections(sVals("show"), sVals("flash"), e)
                 Dim f As String = "/"
                 f = getSelectedPage(sVals("show"), sVals("flash"))
                 Call returnFile(f, sResp)

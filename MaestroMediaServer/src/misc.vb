@@ -92,9 +92,9 @@ Module misc
 	End Function
 	Public Function encode(ByVal val As String) As String
 		On Error Resume Next
-		Dim foo As Object = ""
-		foo = System.Web.HttpUtility.UrlEncode(val)
-		Return foo
+		Dim encoded As String = ""
+		encoded = System.Web.HttpUtility.UrlEncode(val)
+		Return encoded
 	End Function
 
 	''' <summary>
@@ -103,17 +103,15 @@ Module misc
 	''' </summary>
 	Public Function filecode(ByVal val As String) As String
 		On Error Resume Next
-		Dim foo As String = ""
-		Dim gg As String = ""
+		Dim code As String = ""
 		Dim i As Integer '(Micorsoft)WAS LONG
 		For i = 0 To val.Length - 1
 			If Char.IsLetterOrDigit(val.Chars(i)) = True Then
-				gg = gg & val.Chars(i).ToString
+				code = code & val.Chars(i).ToString
 			End If
 
 		Next
-		foo = gg
-		Return foo
+		Return code
 	End Function
 
 	''' <summary>

@@ -17,9 +17,9 @@ Module staticinfo
     Public Function SerializeHash(ByVal obj As Hashtable) As String
 
 
-        Dim gg As New List(Of String)
-        gg.Clear()
-        Dim xss As XmlSerializer = New XmlSerializer(gg.[GetType]())
+        Dim entries As New List(Of String)
+        entries.Clear()
+        Dim xs As XmlSerializer = New XmlSerializer(entries.[GetType]())
 
         Dim writer As System.IO.StringWriter = New System.IO.StringWriter()
         Dim xwriter As XmlTextWriter = New XmlTextWriter(writer)
@@ -28,104 +28,101 @@ Module staticinfo
         For Each t In obj.Keys
             ' Each value must offer ToArray, such as a List(Of String). Key "a" with "x","y"
             ' becomes "a^^^^^x%%%%%y".
-            gg.Add(t & "^^^^^" & Join(obj.Item(t).ToArray, "%%%%%"))
+            entries.Add(t & "^^^^^" & Join(obj.Item(t).ToArray, "%%%%%"))
         Next
 
-        xss.Serialize(xwriter, gg)
+        xs.Serialize(xwriter, entries)
         xwriter.Close()
         Return writer.ToString
     End Function
     Public Function SerializeArtHash(ByVal obj As Hashtable) As String
 
 
-        Dim gg As New List(Of String)
-        gg.Clear()
-        Dim xss As XmlSerializer = New XmlSerializer(gg.[GetType]())
+        Dim entries As New List(Of String)
+        entries.Clear()
+        Dim xs As XmlSerializer = New XmlSerializer(entries.[GetType]())
 
         Dim writer As System.IO.StringWriter = New System.IO.StringWriter()
         Dim xwriter As XmlTextWriter = New XmlTextWriter(writer)
         Dim t As String = ""
         Dim d As String = ""
         For Each t In obj.Keys
-            gg.Add(t & "^^^^^" & obj.Item(t))
+            entries.Add(t & "^^^^^" & obj.Item(t))
         Next
 
-        xss.Serialize(xwriter, gg)
+        xs.Serialize(xwriter, entries)
         xwriter.Close()
         Return writer.ToString
     End Function
     Public Function DeserializeList(ByVal obj As String) As List(Of String)
-        Dim gg As New List(Of String)
-        gg.Clear()
+        Dim entries As New List(Of String)
+        entries.Clear()
         Try
             ' Empty input or unreadable XML gives an empty list; errors go only to appdebug.
             If Len(obj) > 0 Then
-                Dim abc As New List(Of String)
-                Dim xs As XmlSerializer = New XmlSerializer(abc.[GetType]())
+                Dim xs As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
 
                 Dim reader As System.IO.StringReader = New System.IO.StringReader(obj)
-                gg = CType(xs.Deserialize(reader), List(Of String))
+                entries = CType(xs.Deserialize(reader), List(Of String))
             End If
         Catch ex As Exception
             appdebug("Error in Deserializing a List")
         End Try
-        Return gg
+        Return entries
     End Function
     Public Function DeserializeHash(ByVal obj As String) As Hashtable
-        Dim nn As New Hashtable
-        Dim gg As New List(Of String)
-        nn.Clear()
+        Dim table As New Hashtable
+        Dim entries As New List(Of String)
+        table.Clear()
         Try
             If Len(obj) > 0 Then
-                Dim abc As New List(Of String)
-                Dim xs As XmlSerializer = New XmlSerializer(abc.[GetType]())
+                Dim xs As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
 
                 Dim reader As System.IO.StringReader = New System.IO.StringReader(obj)
-                gg = CType(xs.Deserialize(reader), List(Of String))
+                entries = CType(xs.Deserialize(reader), List(Of String))
 
             End If
             Dim i As String = ""
             Dim d As String = ""
-            For Each i In gg
+            For Each i In entries
                 ' Entries without exactly one "^^^^^" are skipped, so a key or value containing
                 ' that marker does not survive a round trip.
                 Dim t() As String = Split(i, "^^^^^")
                 If UBound(t) = 1 Then
                     Dim j As String = t(0)
                     Dim k As String = t(1)
-                    Dim kk As New List(Of String)
-                    kk.Clear()
+                    Dim values As New List(Of String)
+                    values.Clear()
                     ' Split of an empty value gives one empty string, so an empty list comes back
                     ' as a list holding "".
-                    For Each d In Split(CType(k, String), "%%%%%")
-                        kk.Add(d)
+                    For Each d In Split(k, "%%%%%")
+                        values.Add(d)
                     Next
                     ' A duplicate key throws here; the Catch ends the loop, so the table keeps
                     ' only the entries added before it.
-                    nn.Add(j, kk)
+                    table.Add(j, values)
                 End If
             Next
         Catch ex As Exception
             appdebug("Error in Deserializing a Hash")
         End Try
-        Return nn
+        Return table
     End Function
     Public Function DeserializeArtHash(ByVal obj As String) As Hashtable
-        Dim nn As New Hashtable
-        Dim gg As New List(Of String)
-        nn.Clear()
+        Dim table As New Hashtable
+        Dim entries As New List(Of String)
+        table.Clear()
         Try
             If Len(obj) > 0 Then
-                Dim abc As New List(Of String)
-                Dim xs As XmlSerializer = New XmlSerializer(abc.[GetType]())
+                Dim xs As XmlSerializer = New XmlSerializer(GetType(List(Of String)))
 
                 Dim reader As System.IO.StringReader = New System.IO.StringReader(obj)
-                gg = CType(xs.Deserialize(reader), List(Of String))
+                entries = CType(xs.Deserialize(reader), List(Of String))
 
             End If
             Dim i As String = ""
             Dim d As String = ""
-            For Each i In gg
+            For Each i In entries
                 ' As in DeserializeHash, entries without exactly one "^^^^^" are dropped and a
                 ' duplicate key ends the loop.
                 Dim t() As String = Split(i, "^^^^^")
@@ -133,13 +130,13 @@ Module staticinfo
                     Dim j As String = t(0)
                     Dim k As String = t(1)
 
-                    nn.Add(j, k)
+                    table.Add(j, k)
                 End If
             Next
         Catch ex As Exception
             appdebug("Error in Deserializing a Hash")
         End Try
-        Return nn
+        Return table
     End Function
   Public Sub writeFile(val As String) 'just wipes out the file or creates a new file if the file already does not exist
     System.IO.File.WriteAllText(varoutfile, val)
