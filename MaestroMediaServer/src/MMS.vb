@@ -161,12 +161,12 @@ Partial Public Class MMS
         End Try
     End Sub
 
-    Private Sub MMS_onshow(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
+    Private Sub MMS_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         ' Form.Opacity is capped at 1.0, so this makes the form fully opaque.
         Me.Opacity = 100
     End Sub
 
-    Private Sub MMS_noshow(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
+    Private Sub MMS_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
         Me.Opacity = 0.8
     End Sub
 

@@ -16,7 +16,7 @@ Public Class editserver
         oldport = br(1)
     End Sub
 
-    Private Sub addserver_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub editserver_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The spinner is started here but kept hidden until a test begins.
         lcirc.Active = True
         lcirc.Hide()

@@ -7,7 +7,7 @@ Public Class manualip
     ''' </summary>
     Dim manselect As Boolean = False
 
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub manualip_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
 
     End Sub
@@ -42,7 +42,7 @@ Public Class manualip
     ''' <summary>
     ''' pl1 and pl2 act as a radio pair. Each click swaps both images and sets manselect to match.
     ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
+    Private Sub pl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
         pl1.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         pl2.Image = Drawing.Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         manselect = False

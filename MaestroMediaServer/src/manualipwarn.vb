@@ -1,6 +1,6 @@
 Public Class manualipwarn
 
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub manualipwarn_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 

@@ -47,7 +47,7 @@ Public Class serverPlayer
     ''' This handler and pl2_Click swap both images and set plyr together, so the pair acts as one
     ''' radio group.
     ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
+    Private Sub pl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
         Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         plyr = "itunes"

@@ -1,7 +1,7 @@
 Public Class serverstartask2
 
 
-    Private Sub serverPort_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub serverstartask2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
     End Sub

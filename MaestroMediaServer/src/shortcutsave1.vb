@@ -3,7 +3,7 @@ Public Class shortcutsave1
     ''' Holds "browser" or "fullscreen"; only OK saves it, so Cancel discards any clicks.
     ''' </summary>
     Dim btype As String = ""
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub shortcutsave1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         btype = My.Settings.browsertype
         ' "browser", or no stored value (which OK saves as browser), selects Browser Window; any
         ' other stored value shows Full Screen.
@@ -34,7 +34,7 @@ Public Class shortcutsave1
     ''' pl1 is Browser Window and pl2 Full Screen; both images are swapped so exactly one appears
     ''' selected.
     ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
+    Private Sub pl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
         pl1.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         pl2.Image = Bitmap.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         btype = "browser"

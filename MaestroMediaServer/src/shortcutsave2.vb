@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports System.Net
 Public Class shortcutsave2
 
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub shortcutsave2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim counter As Integer = 0
         Dim availIPAdds() As System.Net.IPAddress
         availIPAdds = System.Net.Dns.GetHostAddresses(System.Net.Dns.GetHostName)

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 
 Public Class shortcutupdate
 
-    Private Sub serverPort_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub shortcutupdate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         entertext.Text = MMS.getIP.ToString
     End Sub
 

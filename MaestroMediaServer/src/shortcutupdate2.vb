@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Public Class shortcutupdate2
 
-    Private Sub serverPort_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub shortcutupdate2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         entertext.Text = "http://" + MMS.getIP.ToString
     End Sub
 

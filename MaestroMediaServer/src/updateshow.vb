@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Public Class updateshow
 
 
-    Private Sub update_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub updateshow_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
     End Sub

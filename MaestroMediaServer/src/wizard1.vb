@@ -1,7 +1,7 @@
 Public Class wizard1
 
 
-    Private Sub serverName_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub wizard1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         entertext.Text = My.Settings.servername
 
 

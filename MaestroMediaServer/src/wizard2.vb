@@ -1,7 +1,7 @@
 Public Class wizard2
 
 
-    Private Sub serverPort_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub wizard2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         entertext.Text = My.Settings.ipaddy
 

@@ -4,7 +4,7 @@ Public Class wizard3
     ''' HSPI.getPlayer, so the saved choice reappears only if they match.
     ''' </summary>
     Dim plyr As String = ""
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub wizard3_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim player As String
         player = HSPI.getPlayer
 
@@ -46,7 +46,7 @@ Public Class wizard3
     ''' pl1 stands for iTunes and pl2 for Windows Media Player; each handler sets both images and
     ''' plyr together.
     ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
+    Private Sub pl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
         Me.pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         Me.pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         plyr = "itunes"

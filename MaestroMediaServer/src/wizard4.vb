@@ -5,7 +5,7 @@ Public Class wizard4
     ''' </summary>
     Dim btype As String = ""
 
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub wizard4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         btype = My.Settings.browsertype
         ' "browser", or no setting (which OK saves as browser), shows Browser Window as selected;
         ' any other setting shows Full Screen.
@@ -37,7 +37,7 @@ Public Class wizard4
     ''' <summary>
     ''' pl1 and pl2 act as a radio pair, so each click redraws both images.
     ''' </summary>
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
+    Private Sub pl1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pl1.Click
         pl1.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_selected.png")
         pl2.Image = Image.FromFile(HSPI.hs.getAppPath & "/server_graphics/radio_unselected.png")
         btype = "browser"

@@ -5,7 +5,7 @@ Public Class wizard5
     ''' <summary>
     ''' Fills the list when the form opens; it can end up empty.
     ''' </summary>
-    Private Sub serverPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub wizard5_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim hostname As String = System.Net.Dns.GetHostName()
         Dim addr As System.Net.IPAddress() = System.Net.Dns.GetHostAddresses(hostname)
         Dim i As Integer = 0

@@ -1,7 +1,7 @@
 Imports DeployLX.Licensing.v3
 Public Class wizard6
 
-    Private Sub serverPort_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub wizard6_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
     End Sub
