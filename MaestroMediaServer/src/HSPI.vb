@@ -1097,9 +1097,9 @@ Public Class HSPI
     ''' True.
     ''' </summary>
     Public Class hs
-        Public Shared Sub writelog(ByVal str1 As String, ByVal str2 As String)
+        Public Shared Sub writelog(ByVal category As String, ByVal message As String)
             On Error Resume Next
-            appdebug(str1 & " , " & str2)   'Adds To The Debug Log
+            appdebug(category & " , " & message)   'Adds To The Debug Log
         End Sub
 
         ''' <summary>
